@@ -1,0 +1,5 @@
+Public Class Funcionarios
+    Inherits GlobalConfig
+
+
+End Class
