@@ -1,0 +1,8 @@
+Namespace Ellarix
+    ''' <summary>
+    ''' Ellarix price record. It adds nothing to the base one.
+    ''' </summary>
+    Public Class ArtigoMoeda
+        Inherits _ArtigoMoeda
+    End Class
+End Namespace
