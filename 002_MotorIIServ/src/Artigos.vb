@@ -174,7 +174,7 @@ Public Class Artigos
             objMoedas.PVP6 = obj.PVP6
             objMoedas.Moeda = "EUR"
 
-            Dim SSPrecos As New ArtigoMoedas.Flag
+            Dim SSPrecos As New ArtigosMoedas.Flag
             SSPrecos.MotorPRI = MotorPRI
             SSPrecos.Add(objMoedas, p)
 
@@ -224,7 +224,7 @@ Public Class Artigos
 
             MyBase.Edit(objArtigo, p)
             Dim objPVP As MotorIIObj.Flag.ArtigoMoeda
-            Dim SSPrecos As New ArtigoMoedas.Flag
+            Dim SSPrecos As New ArtigosMoedas.Flag
             SSPrecos.MotorPRI = MotorPRI
             ' The existing price record is fetched after the item update, and only its six PVP
             ' values are replaced.

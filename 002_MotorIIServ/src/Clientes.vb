@@ -69,9 +69,9 @@ Public Class Clientes
             End If
             Dim conta As String = ""
             Select Case obj.TipoMercado
-                Case MotorIIObj._Cliente.enumTipoMercado.Internacional
+                Case MotorIIObj._Cliente.enumTipoMercado.Externo
                     conta = "2111"
-                Case MotorIIObj._Cliente.enumTipoMercado.UE
+                Case MotorIIObj._Cliente.enumTipoMercado.Intracomunitario
                     conta = "2112"
                 Case MotorIIObj._Cliente.enumTipoMercado.Nacional
                     conta = "2113"
@@ -107,9 +107,9 @@ Public Class Clientes
             o.TipoMercado = obj.TipoMercado
             Dim conta As String = ""
             Select Case obj.TipoMercado
-                Case MotorIIObj._Cliente.enumTipoMercado.Internacional
+                Case MotorIIObj._Cliente.enumTipoMercado.Externo
                     conta = "2111"
-                Case MotorIIObj._Cliente.enumTipoMercado.UE
+                Case MotorIIObj._Cliente.enumTipoMercado.Intracomunitario
                     conta = "2112"
                 Case MotorIIObj._Cliente.enumTipoMercado.Nacional
                     conta = "2113"

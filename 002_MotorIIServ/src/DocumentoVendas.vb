@@ -205,7 +205,7 @@ Public Class DocumentoVendas
 
     Public Function CreateDocPdf(ByVal Cliente As String, ByVal TipoDoc As String, ByVal Serie As String, ByVal NumDocInicial As Integer, ByVal NumDocFinal As Integer, ByVal caminho As String, ByVal p As Permissao) As Byte()
         Dim m As New Mapas
-        m.DocToPdfQuotasEllarix(TipoDoc, Serie, NumDocInicial, NumDocFinal, Mapa.ViaDocumento.Original, caminho, p)
+        m.DocToPdfQuotasEllarix(NumDocInicial, NumDocFinal, TipoDoc, Serie, Mapa.ViaDocumento.Original, caminho, p)
         Dim b As Byte() = Getfile(System.Configuration.ConfigurationManager.AppSettings("PdfPath").ToString)
         IO.File.Delete(System.Configuration.ConfigurationManager.AppSettings("PdfPath").ToString)
         Return b
@@ -237,7 +237,7 @@ Public Class DocumentoVendas
             If Len(obj.ModoPag) = 0 Then Throw New Exception("O modo Pagamento não está preenchido.")
             If Len(obj.Entidade) = 0 Then Throw New Exception("O campo Entidade não está preechido.")
             If obj.Linhas Is Nothing Then Throw New Exception("O documento não possui linhas.")
-            If Len(obj.Linhas.Length) = 0 Then Throw New Exception("O documento não possui linhas.")
+            If obj.Linhas.Length = 0 Then Throw New Exception("O documento não possui linhas.")
 
             'for each
             For Each l As MotorIIObj.Flag.LinhaDocumentoVenda In obj.Linhas

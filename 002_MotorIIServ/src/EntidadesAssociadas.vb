@@ -11,13 +11,13 @@ Public Class EntidadesAssociadas
         If Len(obj.TipoEntidade) = 0 Then Throw New Exception("O campo Tipo Entidade não está preenchido")
         If obj.TipoEntidade = "C" Then
             'Clientes
-            If Not ValidaUtilizador("Categorias de Informação", "Clientes", "Criar", p) Then
+            If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Clientes", "Criar", p) Then
                 Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
             End If
         End If
         If obj.TipoEntidade = "F" Then
             'Fornecedor
-            If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Criar", p) Then
+            If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Criar", p) Then
                 Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
             End If
         End If
@@ -29,7 +29,7 @@ Public Class EntidadesAssociadas
 
 
         MotorPRI.Base.EntidadesAssociadas.Actualiza(obj.getObj(), "")
-
+        Return True
 
     End Function
 
@@ -41,13 +41,13 @@ Public Class EntidadesAssociadas
         If Len(obj.TipoEntidade) = 0 Then Throw New Exception("O campo Tipo Entidade não está preenchido")
         If obj.TipoEntidade = "C" Then
             'Clientes
-            If Not ValidaUtilizador("Categorias de Informação", "Clientes", "Modificar", p) Then
+            If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Clientes", "Modificar", p) Then
                 Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
             End If
         End If
         If obj.TipoEntidade = "F" Then
             'Fornecedor
-            If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Modificar", p) Then
+            If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Modificar", p) Then
                 Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
             End If
         End If
@@ -82,16 +82,16 @@ Public Class EntidadesAssociadas
 
 #Region "GetAll"
     Public Function GetAll(ByVal p As Permissao) As DataSet
-        If Not ValidaUtilizador("Categorias de Informação", "Clientes", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Clientes", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para visualizar Clientes!")
         End If
-        If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para visualizar Fornecedores!")
         End If
-        If Not ValidaUtilizador("Categorias de Informação", "Funcionarios", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Funcionarios", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para visualizar Funcionários!")
         End If
-        If Not ValidaUtilizador("Categorias de Informação", "OutrosTerceiros", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "OutrosTerceiros", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para visualizar Outros Terceiros!")
         End If
 
@@ -102,16 +102,16 @@ Public Class EntidadesAssociadas
 
 #Region "GetAllByEntidade"
     Public Function GetAllByEntidade(ByVal Entidade As String, ByVal p As Permissao) As DataSet
-        If Not ValidaUtilizador("Categorias de Informação", "Clientes", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Clientes", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para visualizar Clientes!")
         End If
-        If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para visualizar Fornecedores!")
         End If
-        If Not ValidaUtilizador("Categorias de Informação", "Funcionarios", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Funcionarios", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para visualizar Funcionários!")
         End If
-        If Not ValidaUtilizador("Categorias de Informação", "OutrosTerceiros", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "OutrosTerceiros", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para visualizar Outros Terceiros!")
         End If
 

@@ -7,14 +7,14 @@ Public Class FamiliasArtigos
 
 
     Public Function GetOne(ByVal familia As String, ByVal p As Permissao) As DataSet
-        If Not ValidaUtilizador("Categorias de Informação", "Familias", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Familias", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, "Select * from Familias Where familia=@familia", New SqlClient.SqlParameter("@familia", If(familia, "")))
     End Function
 
     Public Function GetAll(ByVal p As Permissao) As DataSet
-        If Not ValidaUtilizador("Categorias de Informação", "Familias", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Familias", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, String.Format("Select * from Familias"))
@@ -23,7 +23,7 @@ Public Class FamiliasArtigos
 
     Public Function GetOneObj(ByVal familia As String, ByVal p As Permissao) As Familia
 
-        If Not ValidaUtilizador("Categorias de Informação", "Familias", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Familias", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
 

@@ -6,14 +6,14 @@ Imports System.Configuration
 Public Class Fornecedores
     Inherits GlobalConfig
     Public Function GetOne(ByVal sql As String, ByVal p As Permissao) As DataSet
-        If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, sql)
     End Function
 
     Public Function GetAll(ByVal sql As String, ByVal p As Permissao) As DataSet
-        If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, sql)
@@ -21,7 +21,7 @@ Public Class Fornecedores
 
     Public Sub Add(ByVal obj As BasBE100.BasBEFornecedor, ByVal conta As String, ByVal p As Permissao)
 
-        If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Criar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Criar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
 
@@ -43,7 +43,7 @@ Public Class Fornecedores
 
     Public Sub Edit(ByVal obj As BasBE100.BasBEFornecedor, ByVal conta As String, ByVal p As Permissao)
 
-        If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Modificar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Modificar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
 
@@ -63,7 +63,7 @@ Public Class Fornecedores
     End Sub
 
     Public Function GetOneObj(ByVal codigoFornecedor As String, ByVal p As Permissao) As BasBE100.BasBEFornecedor
-        If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
         Return MotorPRI.Base.Fornecedores.Edita(codigoFornecedor)
@@ -85,7 +85,7 @@ Public Class Fornecedores
         End Function
 
         Public Overloads Sub Add(ByVal obj As MotorIIObj.Flag.Fornecedor, ByVal p As Permissao)
-            If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Criar", p) Then
+            If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Criar", p) Then
                 Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
             End If
 
@@ -170,7 +170,7 @@ Public Class Fornecedores
 
 
     Public Function GetOneObjByNIF(ByVal numContrib As String, ByVal p As Permissao) As MotorIIObj.Flag.Fornecedor
-        If Not ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Fornecedores", "Consultar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
 

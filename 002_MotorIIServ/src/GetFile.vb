@@ -1,7 +1,7 @@
 Public Class GetFile
 
     Public Function ReadVirtualFile(ByVal VirtualPath As String, ByVal FileName As String) As Byte()
-        Return Nothing
+        Return ReadFile(System.IO.Path.Combine(VirtualPath, FileName))
     End Function
 
 

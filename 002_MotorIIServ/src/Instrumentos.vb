@@ -6,7 +6,7 @@ Public Class Instrumentos
 
 
     Public Function GetAll(ByVal p As Permissao) As DataSet
-        If Not ValidaUtilizador("Categorias de Informação", "Instrumentos", "Visualizar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Instrumentos", "Visualizar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, String.Format("SELECT     Instrumento, Descricao FROM         Instrumentos"))
