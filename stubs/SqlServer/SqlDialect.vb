@@ -14,10 +14,10 @@ Namespace System.Data.SqlClient
         Private ReadOnly UpdateJoin As New Regex("^\s*UPDATE\s+(\w+)\s+SET\s+(.+?)\s+FROM\s+\1\s+INNER\s+JOIN\s+(\w+)\s+ON\s+(.+?)\s+WHERE\s+(.+)$", Opt)
 
         ''' <summary>
-        ''' Rewrites, outside quoted literals: dbo./[dbo]. prefixes (dropped), LEN( (length(),
-        ''' YEAR(x) (the year as an integer) and a + next to a quoted literal (||); quoted literals
-        ''' 'True'/'False' (1/0) and dates 'M-d-yyyy' or 'yyyy-MM-dd' (midnight, as stored); and
-        ''' UPDATE T ... FROM T INNER JOIN X ON c WHERE w (UPDATE T ... FROM X WHERE (c) AND (w)).
+        ''' Outside quoted literals: drops dbo. and [dbo]. prefixes, LEN( becomes length(, YEAR(x)
+        ''' the year as an integer, and a + next to a quoted literal ||. Quoted literals: 'True' and
+        ''' 'False' become 1 and 0, dates 'M-d-yyyy' and 'yyyy-MM-dd' midnight as stored. Then
+        ''' UPDATE T SET s FROM T INNER JOIN X ON c WHERE w becomes UPDATE T SET s FROM X WHERE (c) AND (w).
         ''' </summary>
         Function Translate(sql As String) As String
             ' Even items are SQL text, odd items the quoted literals between them.
