@@ -67,7 +67,7 @@ Public Class OutrasRetencoes
 
         If (CType(obj, MotorIIObj._OutraRetencao).TipoEntidade = "C") Then CType(obj, MotorIIObj._OutraRetencao).TipoEntidade = "R"
 
-        outraRetencao.TipoValor = CType(obj, MotorIIObj._OutraRetencao).TipoValor
+        outraRetencao.TipoValor = If(CType(obj, MotorIIObj._OutraRetencao).TipoValor, 1, 0)
 
         MotorPRI.PagamentosRecebimentos.OutrasRetencoes.RemoveEntidade(CType(obj, MotorIIObj._OutraRetencao).TipoEntidade, CType(obj, MotorIIObj._OutraRetencao).Entidade)
         MotorPRI.PagamentosRecebimentos.OutrasRetencoes.Actualiza(outraRetencao)
