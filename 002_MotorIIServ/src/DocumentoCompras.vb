@@ -193,6 +193,7 @@ Public Class DocumentoCompras
                 objDocumentoCompra = GetOne(objDocumentoCompra.Tipodoc, objDocumentoCompra.Serie, objDocumentoCompra.NumDoc, p)
 
                 lstObjConv.Add(objDocumentoCompra)
+                objDocumentoCompra = New MotorIIObj.Flag.DocumentoCompra
             Loop
             If Not dtReader Is Nothing Then
                 dtReader.Close()
@@ -277,6 +278,7 @@ Public Class DocumentoCompras
                 objDocumentoCompra = GetOne(objDocumentoCompra.Tipodoc, objDocumentoCompra.Serie, objDocumentoCompra.NumDoc, p)
 
                 lstObjConv.Add(objDocumentoCompra)
+                objDocumentoCompra = New MotorIIObj.Flag.DocumentoCompra
             Loop
             dtReader.Close()
 

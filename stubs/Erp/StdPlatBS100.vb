@@ -102,7 +102,7 @@ Namespace StdPlatBS100
         End Sub
 
         Public Function ImprimeListagem(ByVal mapa As String, ByVal titulo As String, ByVal destino As String, ByVal copias As Integer, ByVal documento As String, ByVal formulaSeleccao As String, ByVal sentido As CRPESentidoOrdenacao, ByVal a As Boolean, ByVal b As Boolean, ByVal c As String, ByVal d As Boolean, ByVal cultura As StdBE100.StdBETipos.EnumGlobalCultures, ByVal e As Boolean, ByVal f As String) As Boolean
-            If Destino <> CRPEExportDestino.edFicheiro Then Return False
+            If Me.Destino <> CRPEExportDestino.edFicheiro Then Return False
             Dim linhas As New List(Of String) From {"Mapa: " & mapa, "Formato: " & _formato.ToString(), "Seleccao: " & formulaSeleccao}
             linhas.AddRange(_definicoes)
             IO.File.WriteAllLines(_ficheiro, linhas)
