@@ -62,15 +62,17 @@ Namespace ErpBS100
     ''' </summary>
     Public Class Registos(Of T As Class)
         Private ReadOnly _chave As Func(Of T, Object())
+        Private ReadOnly _partes As Integer
         Protected ReadOnly _registos As New Dictionary(Of String, T)(StringComparer.OrdinalIgnoreCase)
 
         Public Sub New(ByVal chave As Func(Of T, Object()))
             _chave = chave
+            _partes = chave(Activator.CreateInstance(Of T)()).Length
         End Sub
 
+        ''' <summary>The key's parts as text; parts given beyond the key's own (instalment, version) are ignored.</summary>
         Private Function Chave(ByVal partes As Object()) As String
-            Dim n As Integer = _chave(Activator.CreateInstance(Of T)()).Length
-            Return String.Join(ChrW(0), partes.Take(n).Select(Function(x) Convert.ToString(x).Trim()))
+            Return String.Join(ChrW(0), partes.Take(_partes).Select(Function(x) Convert.ToString(x).Trim()))
         End Function
 
         Public Overridable Sub Actualiza(ByVal obj As T, Optional ByVal empresa As String = "")
@@ -104,18 +106,20 @@ Namespace ErpBS100
 
         Public Function ProximoNumero(ByVal modulo As String, ByVal tipoDoc As String, ByVal serie As String, ByVal reserva As Boolean) As Integer
             Dim ultimo As Integer
-            _ultimos.TryGetValue(modulo & ChrW(0) & tipoDoc & ChrW(0) & serie, ultimo)
+            _ultimos.TryGetValue(Chave(modulo, tipoDoc, serie), ultimo)
             Return ultimo + 1
         End Function
 
         ''' <summary>Gives a new document (number 0) the series' next number; keeps a given one.</summary>
         Friend Function Numera(ByVal modulo As String, ByVal tipoDoc As String, ByVal serie As String, ByVal numDoc As Integer) As Integer
-            If numDoc = 0 Then numDoc = ProximoNumero(modulo, tipoDoc, serie, False)
-            Dim chave = modulo & ChrW(0) & tipoDoc & ChrW(0) & serie
-            Dim ultimo As Integer
-            _ultimos.TryGetValue(chave, ultimo)
-            _ultimos(chave) = Math.Max(ultimo, numDoc)
+            Dim proximo = ProximoNumero(modulo, tipoDoc, serie, False)
+            If numDoc = 0 Then numDoc = proximo
+            _ultimos(Chave(modulo, tipoDoc, serie)) = Math.Max(proximo - 1, numDoc)
             Return numDoc
+        End Function
+
+        Private Shared Function Chave(ByVal modulo As String, ByVal tipoDoc As String, ByVal serie As String) As String
+            Return modulo & ChrW(0) & tipoDoc & ChrW(0) & serie
         End Function
     End Class
 
@@ -189,10 +193,6 @@ Namespace ErpBS100
         ''' <summary>The sales document stand-in holds no withholding, so there is nothing to work out.</summary>
         Public Sub CalculaRetencoes(ByVal doc As VndBEDocumentoVenda, ByVal recalcula As Boolean)
         End Sub
-
-        Public Overloads Function Existe(ByVal filial As String, ByVal tipoDoc As String, ByVal serie As String, ByVal numDoc As Object) As Boolean
-            Return MyBase.Existe(filial, tipoDoc, serie, numDoc)
-        End Function
 
         ''' <summary>
         ''' The report renderer is not rebuilt: it writes a small text file to the path given,
@@ -347,10 +347,6 @@ Namespace ErpBS100
             obj.NumDoc = _motor.Base.Series.Numera("M", obj.Tipodoc, obj.Serie, obj.NumDoc)
             MyBase.Actualiza(obj)
         End Sub
-
-        Public Overloads Function Existe(ByVal filial As String, ByVal tipoDoc As String, ByVal serie As String, ByVal numDoc As Object) As Boolean
-            Return MyBase.Existe(filial, tipoDoc, serie, numDoc)
-        End Function
 
         ''' <summary>The history id of the pending document a settlement line pays; empty when there is none.</summary>
         Public Function DaIdHistPendenteLinhaLiq(ByVal linha As CctBELinhaLiq) As String
