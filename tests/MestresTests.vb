@@ -185,6 +185,12 @@ Public Class MestresTests
         Dim r2 = amb.Motor.PagamentosRecebimentos.OutrasRetencoes.Edita("F", "T2", "R1")
         Assert.Equal({"REC", "PAG"}, {r2.PendenteAGerar, r2.PendenteAGerarEstorno})
         Assert.Equal(0, r2.TipoValor)
+        ' A client's withholdings are kept under "R": a second one replaces the first.
+        amb.Motor.Contabilidade.TiposRendimento.Actualiza(New CblBE100.CblBETipoRendimento With {.TipoRendimento = "R2", .EntidadePag = "EST"})
+        s.Add(New MotorIIObj.Zalrodor.OutraRetencao With {.TipoEntidade = "C", .Entidade = "T1", .TipoRendimento = "R1", .Valor = "1"}, amb.Admin)
+        s.Add(New MotorIIObj.Zalrodor.OutraRetencao With {.TipoEntidade = "C", .Entidade = "T1", .TipoRendimento = "R2", .Valor = "1"}, amb.Admin)
+        Dim ret = amb.Motor.PagamentosRecebimentos.OutrasRetencoes
+        Assert.Equal({False, False, False, True}, {ret.Existe("C", "T1", "R1"), ret.Existe("C", "T1", "R2"), ret.Existe("R", "T1", "R1"), ret.Existe("R", "T1", "R2")})
         Assert.Equal("O tipo de Rendimento é inexistente !", Assert.Throws(Of Exception)(Sub() s.Add(New MotorIIObj.Zalrodor.OutraRetencao With {.TipoEntidade = "F", .Entidade = "T1", .TipoRendimento = "R9"}, amb.Admin)).Message)
 
         Ambiente.Executa("INSERT INTO OutrasRetencoes (TipoEntidade, Entidade, Valor, TipoValor, TipoRendimento) VALUES ('F', 'T1', 2.5, 1, 'R1'), ('F', 'T2', 10, 0, 'R1'), ('C', 'T1', 3, 1, 'R1')")

@@ -49,6 +49,7 @@ Public Class OutrasRetencoes
         End If
 
 
+        If (CType(obj, MotorIIObj._OutraRetencao).TipoEntidade = "C") Then CType(obj, MotorIIObj._OutraRetencao).TipoEntidade = "R"
         Dim outraRetencao As BasBEOutraRetencao = obj.getObj750
         outraRetencao.TipoEntidadeRetencao = tipRend.TipoEntidadeRec
         If (outraRetencao.TipoEntidadeRetencao = Nothing) Then outraRetencao.TipoEntidadeRetencao = tipRend.TipoEntidadePag
@@ -64,8 +65,6 @@ Public Class OutrasRetencoes
         End If
 
         outraRetencao.TipoPrazo = 2
-
-        If (CType(obj, MotorIIObj._OutraRetencao).TipoEntidade = "C") Then CType(obj, MotorIIObj._OutraRetencao).TipoEntidade = "R"
 
         outraRetencao.TipoValor = If(CType(obj, MotorIIObj._OutraRetencao).TipoValor, 1, 0)
 
