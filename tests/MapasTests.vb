@@ -49,12 +49,14 @@ Public Class MapasTests
     <Fact>
     Public Sub DocumentoVendas_CreateDocPdf_RendersTheQuotasReportToThePathGiven()
         Dim amb = Prepara()
-        Dim pdf = Texto(amb.Servico(Of DocumentoVendas)().CreateDocPdf("C1", "QT2", "2009", 1, 5, "pdf/venda_", amb.Admin))
+        Dim pdf = Texto(amb.Servico(Of DocumentoVendas)().CreateDocPdf("C1", "FT", "A", 5, 7, "pdf/quotas.pdf", amb.Admin))
         Assert.Contains("Mapa: MQuotas", pdf)
         Assert.Contains("Formato: efPDF", pdf)
         Assert.Contains("Formula DadosEmpresa=", pdf)
-        Assert.Contains("Parametro TipoDoc=QT2", pdf)
-        Assert.False(IO.File.Exists("pdf/venda_"))
+        For Each parametro In {"NumDocInicial=5", "NumDocFinal=7", "Serie=A", "TipoDoc=FT"}
+            Assert.Contains("Parametro " & parametro, pdf)
+        Next
+        Assert.False(IO.File.Exists("pdf/quotas.pdf"))
     End Sub
 
     <Fact>

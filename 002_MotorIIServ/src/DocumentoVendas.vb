@@ -206,8 +206,8 @@ Public Class DocumentoVendas
     Public Function CreateDocPdf(ByVal Cliente As String, ByVal TipoDoc As String, ByVal Serie As String, ByVal NumDocInicial As Integer, ByVal NumDocFinal As Integer, ByVal caminho As String, ByVal p As Permissao) As Byte()
         Dim m As New Mapas
         m.DocToPdfQuotasEllarix(NumDocInicial, NumDocFinal, TipoDoc, Serie, Mapa.ViaDocumento.Original, caminho, p)
-        Dim b As Byte() = Getfile(System.Configuration.ConfigurationManager.AppSettings("PdfPath").ToString)
-        IO.File.Delete(System.Configuration.ConfigurationManager.AppSettings("PdfPath").ToString)
+        Dim b As Byte() = Getfile(caminho)
+        IO.File.Delete(caminho)
         Return b
     End Function
 

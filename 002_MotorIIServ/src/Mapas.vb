@@ -111,10 +111,10 @@ Public Class Mapas
         End Select
 
 
-        cnSoftwareERP.Mapas.AddParametro("NumDocInicial", "1")
-        cnSoftwareERP.Mapas.AddParametro("NumDocFinal", "11111111")
-        cnSoftwareERP.Mapas.AddParametro("Serie", "2009")
-        cnSoftwareERP.Mapas.AddParametro("TipoDoc", "QT2")
+        cnSoftwareERP.Mapas.AddParametro("NumDocInicial", numdocInicial)
+        cnSoftwareERP.Mapas.AddParametro("NumDocFinal", numdocFinal)
+        cnSoftwareERP.Mapas.AddParametro("Serie", serie)
+        cnSoftwareERP.Mapas.AddParametro("TipoDoc", tipoDoc)
         cnSoftwareERP.Mapas.AddParametro("Cliente", "")
 
 
