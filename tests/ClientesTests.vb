@@ -93,6 +93,12 @@ Public Class ClientesTests
         Dim r = amb.Motor.Base.Clientes.Edita("C2")
         Assert.Equal({"Rui Lda", "Rui Lda", "rui@x.pt"}, {r.Nome, r.NomeFiscal, CStr(r.CamposUtil("CDU_EmailFaturacao").Valor)})
         Assert.Equal("211199", s.GetOneObj("C2", amb.Admin).ContaCBL)
+        ' A client read back without user fields set saves as read.
+        Dim f1 = s.GetOneObj("C1", amb.Admin)
+        Assert.Null(f1.EmailFaturacao)
+        f1.Nome = "Ana Lda"
+        s.Edit(f1, amb.Admin)
+        Assert.Equal("Ana Lda", amb.Motor.Base.Clientes.Edita("C1").Nome)
         Assert.Equal("211101", s.GetOneObj("C1", amb.Admin).ContaCBL)
 
         ' The rows the ERP would have written for the two clients.
@@ -122,7 +128,10 @@ Public Class ClientesTests
         Assert.True(lido.AcordoDebitoDirecto And lido.ProcessarDebDirecto)
         Assert.Equal("AUT-7", lido.NumAutorizacao)
         Assert.Equal(#5/1/2024#, lido.DataAutorizacao)
-        Assert.True(IsDBNull(amb.Motor.Base.Clientes.Edita("C2").CamposUtil("CDU_NumAutorizacao").Valor))
+        Dim sem = s.GetOneObj("C2", amb.Admin)
+        Assert.Null(sem.NumAutorizacao)
+        Assert.False(sem.AcordoDebitoDirecto)
+        Assert.Equal(Date.MinValue, sem.DataAutorizacao)
         Assert.Null(s.GetOneObj("C9", amb.Admin))
 
         Ambiente.Executa("INSERT INTO Clientes (Cliente, Nome, CDU_AcordoDebDirecto, CDU_ProcessarDebDirecto) VALUES ('C1', 'Ana', 1, 1), ('C2', 'Rui', 1, 0), ('X3', 'Eva', 0, 0)")

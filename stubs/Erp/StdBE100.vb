@@ -4,13 +4,13 @@ Imports System.Reflection
 
 Namespace StdBE100
 
-    ''' <summary>A user field (CDU_...): its name and value, DBNull until set.</summary>
+    ''' <summary>A user field (CDU_...): its name and value, Nothing (empty) until set.</summary>
     Public Class StdBECampo
         Public Property Nome As String
-        Public Property Valor As Object = DBNull.Value
+        Public Property Valor As Object
     End Class
 
-    ''' <summary>User fields by name. Reading a name not set yet gives a field holding DBNull.</summary>
+    ''' <summary>User fields by name. Reading a name not set yet gives an empty field.</summary>
     Public Class StdBECampos
         Implements ICloneable
 
