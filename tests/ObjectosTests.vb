@@ -29,6 +29,12 @@ Public Class ObjectosTests
         Assert.Contains("Local as Localidade", textos)
         Assert.Contains("NumContrib as NumContribuinte", textos)
         Assert.Equal(12, textos.Count)
+        ' Each column of a purchase document comes back under its property's name.
+        For Each pi In GetType(MotorIIObj.Flag.DocumentoCompra).GetProperties()
+            For Each a In pi.GetCustomAttributes(GetType(DecorationAttribute), False).Cast(Of DecorationAttribute)()
+                Assert.Equal(pi.Name, a.Description.Split(" "c).Last(), StringComparer.OrdinalIgnoreCase)
+            Next
+        Next
     End Sub
 
     <Fact>

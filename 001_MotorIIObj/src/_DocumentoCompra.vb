@@ -71,10 +71,10 @@ Public Class _DocumentoCompra
         End Set
     End Property
     ''' <summary>
-    ''' The decoration names DescEntidade while the property is DescFornecedor. The value is
+    ''' The column DescEntidade is read as DescFornecedor. The value is
     ''' held as Single, so it carries less precision than the Double values elsewhere.
     ''' </summary>
-    <Decoration("DescEntidade")>
+    <Decoration("DescEntidade as DescFornecedor")>
     Public Property DescFornecedor() As Single
         Get
             Return _obj.DescFornecedor
