@@ -53,6 +53,7 @@ Public Class ArtigosTests
         Assert.Equal({"B2"}, Coluna(s.GetAll("d'ar", "", "3", amb.Admin), "Artigo"))
         Assert.Equal({"A1"}, Coluna(s.GetAll("", "F1", "", amb.Admin), "Artigo"))
         Assert.Empty(Coluna(s.GetAll("", "", "9", amb.Admin), "Artigo"))
+        Assert.Throws(Of Exception)(Function() s.GetAll("", "", "", Ambiente.Utilizador("rui")))
 
         Assert.Equal({"A1"}, Coluna(s.GetAllByArmazem("", "", amb.Admin), "Artigo"))
         Assert.Equal({"A1"}, Coluna(s.GetAllByArmazem("A1", "A1", amb.Admin), "Artigo"))
@@ -78,6 +79,17 @@ Public Class ArtigosTests
         Assert.Equal(-1.0, s.GetPrecoVenda("A1", "U2", "T1", 4, #10/15/2013#, amb.Admin))
         Assert.Equal(-1.0, s.GetPrecoVenda("A1", "U1", "T2", 4, #10/15/2013#, amb.Admin))
         Assert.Throws(Of Exception)(Function() s.GetPrecoVenda("A1", "U1", "T1", 4, #10/15/2013#, Ambiente.Utilizador("ana")))
+
+        ' A server culture that writes decimals with a comma.
+        Dim cultura = CType(Globalization.CultureInfo.InvariantCulture.Clone(), Globalization.CultureInfo)
+        cultura.NumberFormat.NumberDecimalSeparator = ","
+        Dim anterior = Globalization.CultureInfo.CurrentCulture
+        Globalization.CultureInfo.CurrentCulture = cultura
+        Try
+            Assert.Equal(7.5, s.GetPrecoVenda("A1", "U1", "T1", 2.5, #10/15/2013#, amb.Admin))
+        Finally
+            Globalization.CultureInfo.CurrentCulture = anterior
+        End Try
     End Sub
 
     <Fact>
@@ -100,6 +112,7 @@ Public Class ArtigosTests
                      t.Rows.Cast(Of DataRow).Select(Function(r) r("Artigo") & "/" & r("Armazem") & "/" & r("Descricao") & "/" & r("StkActual")))
         Assert.Equal("Cabo", CStr(t.Rows(0)("DescrArtigo")))
         Assert.Equal(1, s.GetStocksByArmazem("A10", "A2", amb.Admin).Tables(0).Rows.Count)
+        Assert.Throws(Of Exception)(Function() s.GetStocksByArmazem("A1", "", Ambiente.Utilizador("rui")))
     End Sub
 
     <Fact>
@@ -157,7 +170,7 @@ Public Class ArtigosTests
         InsereArtigo("C3", "Ficha", "F1", "A1")
         InsereArtigo("D4", "Cabo sem preço", "F1", "A1")
         Ambiente.Executa("INSERT INTO ArtigoMoeda (Artigo, Moeda, Unidade, PVP1) VALUES ('A1', 'EUR', 'UN', 1), ('B2', 'EUR', 'UN', 2), ('C3', 'EUR', 'UN', 3)")
-        Ambiente.Executa("INSERT INTO INV_ValoresActuaisStock (Artigo, Armazem, Stock) VALUES ('A1', 'A1', 4), ('C3', 'A1', 1)")
+        Ambiente.Executa("INSERT INTO INV_ValoresActuaisStock (Artigo, Armazem, Stock, DataStock, Bloqueado) VALUES ('A1', 'A1', 4, @p0, 1), ('C3', 'A1', 1, @p0, 0)", #3/1/2024#)
 
         Dim todos = s.GetAll("", Nothing, Nothing, amb.Admin)
         Assert.Equal({"A1", "B2", "C3"}, Coluna(todos, "Artigo"))
@@ -168,9 +181,16 @@ Public Class ArtigosTests
         Assert.Equal({"B2"}, Coluna(s.GetAll("", "", True, amb.Admin), "Artigo"))
         Assert.Equal({"A1"}, Coluna(s.GetAll("Cabo", "", False, amb.Admin), "Artigo"))
         Assert.Equal({"A1", "C3"}, Coluna(s.GetAll("", "F1", False, amb.Admin), "Artigo"))
-        Assert.Throws(Of Exception)(Function() s.GetAll("Cabo", "", Nothing, Ambiente.Utilizador("ana")))
+        Dim ana = Ambiente.Utilizador("ana")
+        Assert.Throws(Of Exception)(Function() s.GetAll("Cabo", "", Nothing, ana))
+        Assert.Throws(Of Exception)(Function() s.GetAll("", "", Nothing, ana))
+        Assert.Throws(Of Exception)(Function() s.GetStock("A1", ana))
+        Assert.Throws(Of Exception)(Function() s.GetPrecos("C3", ana))
 
-        Assert.Equal(4.0, CDbl(s.GetStock("A1", amb.Admin).Tables(0).Rows(0)("Stock")))
+        Dim stock = s.GetStock("A1", amb.Admin).Tables(0)
+        Assert.Equal(4.0, CDbl(stock.Rows(0)("Stock")))
+        Assert.Equal(#3/1/2024#, CDate(stock.Rows(0)("DataStock")))
+        Assert.True(CBool(stock.Rows(0)("Bloqueado")))
         Assert.Null(s.GetStock("", amb.Admin))
         Assert.Equal({"EUR"}, Coluna(s.GetPrecos("C3", amb.Admin), "Moeda"))
         Assert.Null(s.GetPrecos(Nothing, amb.Admin))

@@ -124,6 +124,7 @@ Public Class ClientesTests
         d.NumAutorizacao = "AUT-7"
         d.DataAutorizacao = #5/1/2024#
         s.Edit(d, amb.Admin)
+        Assert.Equal("2111", s.GetContaCBL("C1", amb.Admin))
         Dim lido = s.GetOneObj("C1", amb.Admin)
         Assert.True(lido.AcordoDebitoDirecto And lido.ProcessarDebDirecto)
         Assert.Equal("AUT-7", lido.NumAutorizacao)

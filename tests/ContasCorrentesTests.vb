@@ -43,6 +43,7 @@ Public Class ContasCorrentesTests
         Assert.False(svc.CheckNumDocExterno(p, "C1", "17", "NDB", 2023))
         Assert.False(svc.CheckNumDocExterno(p, "C1", "18", "NDB", 2024))
         Assert.False(svc.CheckNumDocExterno(p, "C1", "17", "NCR", 2024))
+        Assert.False(svc.CheckNumDocExterno(p, "C2", "17", "NDB", 2024))
         Dim semDireito = Ambiente.Utilizador("rui")
         Assert.Throws(Of Exception)(Function() svc.GetAll("SELECT 1", semDireito))
         Assert.Throws(Of Exception)(Function() svc.CheckNumDocExterno(semDireito, "C1", "17", "NDB", 2024))
@@ -104,6 +105,14 @@ Public Class ContasCorrentesTests
         Assert.Equal({"ND", "ND"}, l.Select(Function(x) x.CodIva))
         Assert.Equal({60.0, 40.0}, l.Select(Function(x) x.Incidencia))
         Assert.Equal({0.0, 0.0}, l.Select(Function(x) x.ValorIva))
+
+        ' Lines with the no-VAT code, under a no-VAT rubric or a rubric with VAT.
+        Assert.Equal(3, svc.Add(Documento("E1", "F", Linha("RND", "ND", 100)), amb.Admin, amb.Motor))
+        Assert.Equal(4, svc.Add(Documento("E1", "F", Linha("R1", "ND", 50)), amb.Admin, amb.Motor))
+        l = {3, 4}.SelectMany(Function(n) amb.Motor.PagamentosRecebimentos.Pendentes.Edita("000", "M", "NDB", "A", n).Linhas).ToList()
+        Assert.Equal({"ND", "ND", "ND", "ND"}, l.Select(Function(x) x.CodIva))
+        Assert.Equal({60.0, 40.0, 30.0, 20.0}, l.Select(Function(x) x.Incidencia))
+        Assert.Equal({0.0, 0.0, 0.0, 0.0}, l.Select(Function(x) x.ValorIva))
     End Sub
 
     <Fact>
@@ -193,10 +202,12 @@ Public Class ContasCorrentesTests
     Public Sub MovimentosBancarios_EllarixAdd_SavesTheMovementWithTheUser()
         Dim amb As New Ambiente
         Dim svc = amb.Servico(Of MotorIIServ.MovimentosBancarios.Ellarix)()
-        svc.Add(New MotorIIObj.Ellarix.MovimentoBancario With {.ContaBancaria = "CGD", .Movimento = "DEP", .Numero = "7", .Valor = 80}, New MotorIIObj.Permissao("ana", Ambiente.Empresa, False))
+        svc.Add(New MotorIIObj.Ellarix.MovimentoBancario With {.ContaBancaria = "CGD", .Movimento = "DEP", .Numero = "7", .Valor = 80}, Ambiente.Utilizador("ana", "Categorias de Informação", "MovimentosBancarios", "Criar"))
         Dim mov = amb.Motor.Tesouraria.MovimentoBancario.Edita("CGD", "DEP", "7")
         Assert.Equal("ana", mov.Utilizador)
         Assert.Equal(80, mov.Valor)
+        Assert.Throws(Of Exception)(Sub() svc.Add(New MotorIIObj.Ellarix.MovimentoBancario With {.ContaBancaria = "CGD", .Movimento = "DEP", .Numero = "8", .Valor = 5}, Ambiente.Utilizador("rui")))
+        Assert.False(amb.Motor.Tesouraria.MovimentoBancario.Existe("CGD", "DEP", "8"))
     End Sub
 
 End Class

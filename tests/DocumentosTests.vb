@@ -53,6 +53,15 @@ Public Class DocumentosTests
         Assert.True(s.Existe("000", 1, "FA", "2013"))
         Assert.False(s.Existe("000", 2, "FA", "2013"))
         Assert.Equal(2, s.ProximoNumDoc("FA", "2013"))
+
+        ' A document in another currency updates that currency's rate, not the dollar's.
+        amb.Motor.Base.Moedas.Actualiza(New BasBE100.BasBEMoeda With {.Moeda = "GBP", .Compra = 1, .Venda = 1})
+        Dim libras = Venda("A", 1).getObj(amb.Motor)
+        libras.Moeda = "GBP"
+        libras.Cambio = 0.85
+        s.Add(libras, Nothing, amb.Admin)
+        Assert.Equal(0.85, amb.Motor.Base.Moedas.Edita("GBP").Venda)
+        Assert.Equal(1.25, amb.Motor.Base.Moedas.Edita("USD").Venda)
     End Sub
 
     <Fact>

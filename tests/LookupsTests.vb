@@ -239,6 +239,24 @@ Public Class LookupsTests
         Assert.Contains("não possui permissões", ex.Message)
         Assert.Throws(Of Exception)(Function() amb.Servico(Of Categorias).GetAll(p))
         Assert.Throws(Of Exception)(Function() amb.Servico(Of ContasBancarias).GetAll("", p))
+        Assert.Throws(Of Exception)(Function() amb.Servico(Of TipoDocumentosCCT).GetAllCCCPendentes("SUL", p))
+        Assert.Throws(Of Exception)(Function() amb.Servico(Of TipoDocumentosCCT).GetAllSeriesTipoDocumentosCCT("REC", p))
+        Assert.Throws(Of Exception)(Function() amb.Servico(Of DocCustosIntegracao).GetAll(p))
+        Assert.Throws(Of Exception)(Function() amb.Servico(Of DocCustosIntegracao).GetAllArtigos(p))
     End Sub
+
+    <Fact>
+    Public Sub Servicos_NoLongerUsed_AreFreed()
+        Dim servico = Largado()
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+        GC.Collect()
+        Assert.False(servico.IsAlive)
+    End Sub
+
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+    Private Shared Function Largado() As WeakReference
+        Return New WeakReference(New Bancos)
+    End Function
 
 End Class

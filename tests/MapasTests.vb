@@ -118,6 +118,9 @@ Public Class MapasTests
 
         Assert.Equal("O nome do ficheiro não é válido.", Assert.Throws(Of Exception)(Function() compras.AddAnexo(amb.Admin, New Anexo With {.FileName = "../App.config", .TipoDoc = "VFA", .Serie = "2013", .NumDoc = 1})).Message)
         Assert.Equal("Nome de ficheiro de anexo inválido!", Assert.Throws(Of Exception)(Function() cc.AddAnexo(amb.Admin, New Anexo With {.FileName = "../App.config", .Modulo = "M", .TipoDoc = "ND", .Serie = "2013", .NumDoc = 1})).Message)
+        Dim rui = Ambiente.Utilizador("rui")
+        Assert.Throws(Of Exception)(Function() compras.AddAnexo(rui, New Anexo With {.FileName = "nota.txt", .TipoDoc = "VFA", .Serie = "2013", .NumDoc = 1}))
+        Assert.Throws(Of Exception)(Function() cc.AddAnexo(rui, New Anexo With {.FileName = "nota.txt", .Modulo = "M", .TipoDoc = "ND", .Serie = "2013", .NumDoc = 1}))
         Assert.Equal(antes + 2, StdPlatBS100.StdBSAnexos.Registados.Count)
     End Sub
 

@@ -51,6 +51,9 @@ Public Class MestresTests
         Assert.Equal({"Pais", "PaisDescricao"}, Colunas(s.GetAll(amb.Admin)))
         Assert.Equal({"ES/Espanha", "PT/Portugal"}, Linhas(s.GetAll(amb.Admin)))
         Assert.Equal({"ES/Espanha"}, Linhas(s.GetOne("ES", amb.Admin)))
+        Dim leitor = Ambiente.Utilizador("eva", "Categorias de Informação", "Paises", "Visualizar")
+        Assert.Equal(2, s.GetAll(leitor).Tables(0).Rows.Count)
+        Assert.Equal({"PT/Portugal"}, Linhas(s.GetOne("PT", leitor)))
     End Sub
 
     <Fact>
@@ -78,6 +81,12 @@ Public Class MestresTests
         c.Delete("02", "05", amb.Admin)
         f.Delete("02", "05", "03", amb.Admin)
         Assert.False(rh.Distritos.Existe("02") OrElse rh.DistritoConcelhos.Existe("05", "02") OrElse rh.DistritoConcFreguesias.Existe("03", "05", "02"))
+
+        ' A council is created under the council's own right, not the district's.
+        c.Add(New MotorIIObj.DistritoConcelho With {.Distrito = "01", .Concelho = "06", .Descricao = "Ílhavo"}, Ambiente.Utilizador("ana", "Categorias de Informação", "DistritoConcelho", "Criar"))
+        Assert.True(rh.DistritoConcelhos.Existe("06", "01"))
+        Assert.Throws(Of Exception)(Sub() c.Add(New MotorIIObj.DistritoConcelho With {.Distrito = "01", .Concelho = "07", .Descricao = "Ovar"}, Ambiente.Utilizador("rui", "Categorias de Informação", "Distritos", "Criar")))
+        Assert.False(rh.DistritoConcelhos.Existe("07", "01"))
         Assert.True(rh.Distritos.Existe("01") AndAlso rh.DistritoConcelhos.Existe("05", "01") AndAlso rh.DistritoConcFreguesias.Existe("03", "05", "01"))
 
         Assert.Equal("A Descrição não está preenchida", Assert.Throws(Of Exception)(Sub() d.Add(New MotorIIObj.Distrito With {.Distrito = "03"}, amb.Admin)).Message)
@@ -147,6 +156,10 @@ Public Class MestresTests
         Assert.False(cbl.CentrosCusto.Existe(2012, "C2"))
         Assert.Throws(Of Exception)(Sub() s.Add(New MotorIIObj.Zalrodor.CentroCusto With {.Ano = "2012", .Centro = "C3"}, Ambiente.Utilizador("ana")))
         Assert.False(cbl.CentrosCusto.Existe(2012, "C3"))
+        ' Rewriting the years where the centre is present needs the right to modify it.
+        Dim criador = Ambiente.Utilizador("rui", "Categorias de Informação", "PlanoCentros", "Criar")
+        Assert.Throws(Of Exception)(Sub() s.Add(New MotorIIObj.Zalrodor.CentroCusto With {.Centro = "C1", .Descricao = "Outra"}, criador))
+        Assert.Equal("Obras", cbl.CentrosCusto.Edita(2012, "C1").Descricao)
     End Sub
 
     <Fact>
@@ -192,6 +205,10 @@ Public Class MestresTests
         Dim ret = amb.Motor.PagamentosRecebimentos.OutrasRetencoes
         Assert.Equal({False, False, False, True}, {ret.Existe("C", "T1", "R1"), ret.Existe("C", "T1", "R2"), ret.Existe("R", "T1", "R1"), ret.Existe("R", "T1", "R2")})
         Assert.Equal("O tipo de Rendimento é inexistente !", Assert.Throws(Of Exception)(Sub() s.Add(New MotorIIObj.Zalrodor.OutraRetencao With {.TipoEntidade = "F", .Entidade = "T1", .TipoRendimento = "R9"}, amb.Admin)).Message)
+        Assert.Equal("O outro terceiro é inexistente !", Assert.Throws(Of Exception)(Sub() s.Add(New MotorIIObj.Zalrodor.OutraRetencao With {.TipoEntidade = "F", .Entidade = "T9", .TipoRendimento = "R1"}, amb.Admin)).Message)
+        Assert.Throws(Of Exception)(Sub() s.Add(New MotorIIObj.Zalrodor.OutraRetencao With {.TipoEntidade = "F", .Entidade = "T1", .TipoRendimento = "R2", .Valor = "5"}, Ambiente.Utilizador("ana")))
+        Assert.True(ret.Existe("F", "T1", "R1"))
+        Assert.False(ret.Existe("F", "T1", "R2"))
 
         Ambiente.Executa("INSERT INTO OutrasRetencoes (TipoEntidade, Entidade, Valor, TipoValor, TipoRendimento) VALUES ('F', 'T1', 2.5, 1, 'R1'), ('F', 'T2', 10, 0, 'R1'), ('C', 'T1', 3, 1, 'R1')")
         Assert.Equal({"C/T1", "F/T1"}, s.GetAll(amb.Admin).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) r("TipoEntidade") & "/" & r("Entidade")).OrderBy(Function(x) x))

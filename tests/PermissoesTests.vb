@@ -15,6 +15,12 @@ Public Class PermissoesTests
         Assert.True(Permissoes.ValidaUtilizador("Categorias de Informação", "Clientes", "Anular", amb.Admin))
         Dim ex = Assert.Throws(Of Exception)(Function() Permissoes.ValidaUtilizador("Categorias de Informação", "Clientes", "Criar", New MotorIIObj.Permissao()))
         Assert.Contains("autenticado", ex.Message)
+        ' A row for every company brings in its own profile only, not ana's.
+        Ambiente.ExecutaEm("Empre", "INSERT INTO Permissoes (Utilizador, Empresa, Perfil) VALUES ('eva', '***', 'leitura')")
+        Ambiente.ExecutaEm("Empre", "INSERT INTO PermissoesVarPerfis (Perfil, Empresa, Entidade, Atributo, Operacao) VALUES ('leitura', @p0, 'Categorias de Informação', 'Clientes', 'Consultar')", Ambiente.Empresa)
+        Dim eva As New MotorIIObj.Permissao("eva", Ambiente.Empresa, False)
+        Assert.True(Permissoes.ValidaUtilizador("Categorias de Informação", "Clientes", "Consultar", eva))
+        Assert.False(Permissoes.ValidaUtilizador("Categorias de Informação", "Clientes", "Criar", eva))
     End Sub
 
     <Fact>

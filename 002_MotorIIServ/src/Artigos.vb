@@ -73,7 +73,7 @@ Public Class Artigos
             strSQL = String.Format(" select StkActual, PCMedio AS PrecoCustoMedio, Modelo, SubFamilia, TratamentoSeries, Artigo.Artigo AS Artigo, Descricao, UnidadeBase, IVA, TipoArtigo, Marca, Familia, ArmazemSugestao AS Armazem,Artigo.MovStock, TDU_Precos.CDU_IVAInc AS IvaIncluido, Artigo.CDU_SujAdia as SujeitoAadiantamento,artigo.cdu_GestLoc as GestaoLocal from Artigo  LEFT JOIN TDU_Precos ON TDU_Precos.CDU_Artigo = Artigo.Artigo where descricao like '%" + If(Descricao, "").Replace("'", "''") + "%'  and tipoartigo like '%" + If(TipoArtigo, "").Replace("'", "''") + "%' ")
             If Familia.Length > 0 Then strSQL = strSQL + " and familia like '%" + Familia.Replace("'", "''") + "%'"
             strSQL = strSQL + " group by StkActual, PCMedio, Modelo, SubFamilia, TratamentoSeries, Artigo.Artigo, Descricao, UnidadeBase, IVA, TipoArtigo, Marca, Familia, ArmazemSugestao,Artigo.MovStock, TDU_Precos.CDU_IVAInc, Artigo.CDU_SujAdia,artigo.cdu_GestLoc"
-            Return Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, strSQL)
+            Return MyBase.GetAll(strSQL, p)
         End Function
 
         ''' <summary>
@@ -98,12 +98,11 @@ Public Class Artigos
         Public Function GetPrecoVenda(Artigo As String, UnidadeExploracao As String, TipoTerceiro As String, Quantidade As Double, Data As Date, p As MotorIIObj.Permissao) As Double
             If Permissoes.ValidaUtilizador("Categorias de Informação", "Artigo", "Visualizar", p) = False Then Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
             Dim strSql As String
-            ' The date is written as month-day-year without zero padding, so day 5 of month 3
-            ' becomes 3-5 followed by the year.
-            strSql = "SELECT CDU_Preco FROM TDU_Precos WHERE (CDU_TipTer = '" & If(TipoTerceiro, "").Replace("'", "''") & "') AND (CDU_Artigo = '" & If(Artigo, "").Replace("'", "''") & "') AND ('" & Data.Month & "-" & Data.Day & "-" & Data.Year & "' BETWEEN CDU_DatIni AND CDU_DatFin) AND (" & Quantidade & " BETWEEN CDU_QtMin AND " & "   CDU_QtMax) "
+            ' The date and the quantity go as parameters, whatever the server's culture or date order.
+            strSql = "SELECT CDU_Preco FROM TDU_Precos WHERE (CDU_TipTer = '" & If(TipoTerceiro, "").Replace("'", "''") & "') AND (CDU_Artigo = '" & If(Artigo, "").Replace("'", "''") & "') AND (@Data BETWEEN CDU_DatIni AND CDU_DatFin) AND (@Quantidade BETWEEN CDU_QtMin AND " & "   CDU_QtMax) "
             ' Without a unit, rows for any unit can match.
             If Not String.IsNullOrEmpty(UnidadeExploracao) Then strSql += String.Format(" and cdu_uniexp = '{0}'", UnidadeExploracao.Replace("'", "''"))
-            Dim DS As DataSet = Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, strSql)
+            Dim DS As DataSet = Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, strSql, New SqlClient.SqlParameter("@Data", Data), New SqlClient.SqlParameter("@Quantidade", Quantidade))
             If DS.Tables(0).Rows.Count > 0 Then
                 Return DS.Tables(0).Rows(0).Item(0)
             Else
@@ -131,7 +130,7 @@ Public Class Artigos
         Public Function GetStocksByArmazem(Artigo As String, Armazem As String, p As MotorIIObj.Permissao) As DataSet
             Dim strSQL As String
             strSQL = "SELECT     ArtigoArmazem.Artigo, Artigo.Descricao AS DescrArtigo, ArtigoArmazem.Armazem, Armazens.Descricao, ArtigoArmazem.StkActual,ArtigoArmazem.PCMedio as PrecoCustoMedio FROM ArtigoArmazem INNER JOIN  Armazens ON ArtigoArmazem.Armazem = Armazens.Armazem INNER JOIN  Artigo ON ArtigoArmazem.Artigo = Artigo.Artigo WHERE     (ArtigoArmazem.Artigo LIKE '%" + If(Artigo, "").Replace("'", "''") + "%') AND (ArtigoArmazem.Armazem LIKE '%" + If(Armazem, "").Replace("'", "''") + "%') ORDER BY ArtigoArmazem.Artigo, ArtigoArmazem.Armazem"
-            Return Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, strSQL)
+            Return MyBase.GetAll(strSQL, p)
         End Function
     End Class
     ''' <summary>
@@ -289,15 +288,15 @@ Public Class Artigos
 
         ''' <summary>
         ''' Builds a WHERE clause only from the filters supplied. For example, Descricao "cabo"
-        ''' with anulado False gives "descricao like '%cabo%' and artigoanulado=0". Filtered
-        ''' queries go through the base GetAll and its "Visualizar" check. The INNER JOIN drops
+        ''' with anulado False gives "descricao like '%cabo%' and artigoanulado=0". Every
+        ''' query goes through the base GetAll and its "Visualizar" check. The INNER JOIN drops
         ''' items that have no ArtigoMoeda row.
         ''' </summary>
         Public Overloads Function GetAll(Descricao As String, Familia As String, anulado As Boolean?, p As MotorIIObj.Permissao) As DataSet
             Dim strSQL As String
             strSQL = String.Format("Select {0} from Artigo  INNER JOIN ArtigoMoeda ON Artigo.Artigo = ArtigoMoeda.Artigo ", GetPropertiesDecoratedValue(GetType(MotorIIObj.Flag.Artigo)))
             If String.IsNullOrEmpty(Descricao) And String.IsNullOrEmpty(Familia) And anulado.HasValue = False Then
-                Return Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, strSQL)
+                Return GetAll(strSQL, p)
             Else
                 strSQL += " where "
                 If Not String.IsNullOrEmpty(Descricao) Then
@@ -325,9 +324,9 @@ Public Class Artigos
         ''' check for it.
         ''' </summary>
         Public Overloads Function GetStock(Artigo As String, p As MotorIIObj.Permissao) As DataSet
-            Dim strSQL As String = String.Format("SELECT [Artigo]  ,[Armazem]      ,[Localizacao]      ,[Lote]      ,[EstadoStock]      ,[Stock]      ,[DataStock]     [Bloqueado]  FROM [INV_ValoresActuaisStock] where Artigo ='{0}' ", If(Artigo, "").Replace("'", "''"))
+            Dim strSQL As String = String.Format("SELECT [Artigo]  ,[Armazem]      ,[Localizacao]      ,[Lote]      ,[EstadoStock]      ,[Stock]      ,[DataStock],     [Bloqueado]  FROM [INV_ValoresActuaisStock] where Artigo ='{0}' ", If(Artigo, "").Replace("'", "''"))
             If Not String.IsNullOrEmpty(Artigo) Then
-                Return Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, strSQL)
+                Return GetAll(strSQL, p)
             Else
                 Return Nothing
             End If
@@ -339,7 +338,7 @@ Public Class Artigos
         Public Overloads Function GetPrecos(Artigo As String, p As MotorIIObj.Permissao) As DataSet
             Dim strSQL As String = String.Format(" SELECT [Artigo]      ,[Moeda]      ,[PVP1]      ,[PVP2]      ,[PVP3]      ,[PVP4]      ,[PVP5]      ,[PVP6]      ,[Unidade]     FROM [dbo].[ArtigoMoeda]  where Artigo ='{0}' ", If(Artigo, "").Replace("'", "''"))
             If Not String.IsNullOrEmpty(Artigo) Then
-                Return Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, strSQL)
+                Return GetAll(strSQL, p)
             Else
                 Return Nothing
             End If

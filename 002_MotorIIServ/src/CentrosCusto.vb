@@ -17,7 +17,7 @@ Public Class CentrosCusto
         ''' TipoConta is always set to "M". With no year given, the centre is written into every
         ''' fiscal year after 2011: created where missing, with only its description updated
         ''' where present. For example, years 2010 to 2014 touch 2012, 2013 and 2014. With a
-        ''' year given, only that year is created.
+        ''' year given, only that year is created. Creating checks "Criar", updating "Modificar".
         ''' </summary>
         Public Overloads Sub Add(obj As MotorIIObj.Zalrodor.CentroCusto, p As MotorIIObj.Permissao)
             Dim oNN As CblBE100.CblBECentroCusto = obj.getObj750
@@ -31,6 +31,7 @@ Public Class CentrosCusto
                         ' the same centre data.
                         oNN.Ano = i
                         If MotorPRI.Contabilidade.CentrosCusto.Existe(oNN.Ano, obj.Centro) Then
+                            If Permissoes.ValidaUtilizador("Categorias de Informação", "PlanoCentros", "Modificar", p) = False Then Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
                             Dim o750EDIT As CblBE100.CblBECentroCusto
                             o750EDIT = MotorPRI.Contabilidade.CentrosCusto.Edita(oNN.Ano, obj.Centro)
                             o750EDIT.Ano = oNN.Ano

@@ -332,7 +332,7 @@ Public Class Clientes
             o.CamposUtil("CDU_ProcessarDebDirecto").Valor = obj.ProcessarDebDirecto
             o.CamposUtil("CDU_NumAutorizacao").Valor = obj.NumAutorizacao
             o.CamposUtil("CDU_DataAutorizacao").Valor = obj.DataAutorizacao
-            Dim conta As String = 0
+            Dim conta As String = GetContaCBL(obj.Cliente, p)
             MyBase.Edit(o, conta, p)
         End Sub
 

@@ -66,6 +66,7 @@ Public Class ContaCBL
                     End If
                 Next
             End If
+            If conta = "" Then conta = "1".PadLeft(tamanho, "0"c)
 
             If ds.Tables.Count > 0 And ds.Tables(0).Rows.Count > 0 Then
                 Dim strUpdate As String = "update [CnfTabLigCBL] set Conta =@Conta where Tabela=@Tabela and Ano=@Ano and Plano=@Plano and Coluna=@Coluna and Entidade=@Entidade"

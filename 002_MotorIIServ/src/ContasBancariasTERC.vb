@@ -55,15 +55,15 @@ Public Class ContasBancariasTERC
 
     Public Overloads Sub Edit(ByVal obj As BasBE100.BasBEContaBancariaTerc, ByVal p As MotorIIObj.Permissao)
         If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Bancos", "Criar", p) Then Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
-        If obj.Default = True Then
-            executeCommandNonQuery("UPDATE ContasBancariasTerc   SET [Default]=0 WHERE entidade='" & Replace(obj.Entidade, "'", "''") & "' and tipoentidade='C'", p)
-        End If
 
         ' Edit only changes an existing record and throws when none matches. The fields are copied
         ' onto the loaded object, so stored fields not listed here keep their values.
         Dim newObj As BasBE100.BasBEContaBancariaTerc = MotorPRI.Base.ContasBancariasTerceiros.Edita(obj.TipoEntidade, obj.Entidade, obj.Conta)
 
         If newObj Is Nothing Then Throw New Exception("Conta não encontrada!!!")
+        If obj.Default = True Then
+            executeCommandNonQuery("UPDATE ContasBancariasTerc   SET [Default]=0 WHERE entidade='" & Replace(obj.Entidade, "'", "''") & "' and tipoentidade='C'", p)
+        End If
         newObj.Balcao = obj.Balcao
         newObj.Banco = obj.Banco
         newObj.BIC = obj.BIC

@@ -8,7 +8,7 @@ Public Class ContasCorrentes
         ''' <summary>
         ''' When allocation keys exist for the entity in the current year, each incoming line
         ''' becomes one line per cost centre. Otherwise lines are copied one to one. The return
-        ''' value is the series' next number minus one, taken after the save.
+        ''' value is the number the saved document got.
         ''' </summary>
         Public Overloads Function Add(ByVal obj As MotorIIObj.Zalrodor.ContasCorrentes, ByVal p As MotorIIObj.Permissao, ByVal motor As ErpBS100.ErpBS) As Integer
             Dim consulta As String = ""
@@ -86,12 +86,14 @@ Public Class ContasCorrentes
 
             ' The last row wins. With no row, iva stays empty and consulta stays as it was.
             ' GetString throws on a NULL Iva or ContaCBL.
-            While ReaderRubrica.Read()
-                iva = ReaderRubrica.GetString(1)
-                consulta = ReaderRubrica.GetString(2)
-            End While
-
-            ReaderRubrica.Close()
+            Try
+                While ReaderRubrica.Read()
+                    iva = ReaderRubrica.GetString(1)
+                    consulta = ReaderRubrica.GetString(2)
+                End While
+            Finally
+                ReaderRubrica.Close()
+            End Try
 
             For i As Integer = 0 To obj.Linhas.Length - 1
                 Dim newLn As CctBE100.CctBELinhaPendente = obj.Linhas(i).getObj
@@ -142,11 +144,11 @@ Public Class ContasCorrentes
 
                                 ' VAT is taken out of a VAT-inclusive total: total × rate / (100 +
                                 ' rate). Example: total 123 with code "23" gives 23.00 VAT and
-                                ' 100.00 incidence. CodIva must parse as a number, and "6" becomes
-                                ' "06".
+                                ' 100.00 incidence. "6" becomes "06"; a code that is no number, such
+                                ' as "ND", counts as rate 0.
                                 Dim taxaIvaInteger As String = (obj.Linhas(i).CodIva.ToString()).PadLeft(2, "0"c)
-                                Dim AlicIvaDbl As Double = Double.Parse(taxaIvaInteger)
-                                Dim valorIva As Object = Math.Round(valorTotalLin * (AlicIvaDbl / (100 + taxaIvaInteger)), 2)
+                                Dim AlicIvaDbl As Double = Val(taxaIvaInteger)
+                                Dim valorIva As Object = Math.Round(valorTotalLin * (AlicIvaDbl / (100 + AlicIvaDbl)), 2)
                                 Dim Incidencia As Object = Math.Round(valorTotalLin - valorIva, 2)
                                 newLin.CodIva = taxaIvaInteger
                                 newLin.ValorIva = valorIva
@@ -168,7 +170,7 @@ Public Class ContasCorrentes
                                 newLin.Incidencia = Incidencia
                             End If
                         End If
-                        alicIva = obj.Linhas(i).CodIva
+                        alicIva = Val(obj.Linhas(i).CodIva)
                         newLin.CBLContaLigacaoGeral = consulta
                         If Not motorBaseRubrica.Vazia Then
                             newLin.CBLContaLigacaoGeral = consulta
@@ -224,8 +226,8 @@ Public Class ContasCorrentes
             newObj.NumDoc = novoObj.NumDoc
 
             If novoObj.Moeda <> "EUR" Then
-                obj.Moeda = novoObj.Moeda
-                obj.Cambio = novoObj.Cambio
+                newObj.Moeda = novoObj.Moeda
+                newObj.Cambio = novoObj.Cambio
             End If
             newObj.ContaCBL = consulta
 
@@ -233,7 +235,7 @@ Public Class ContasCorrentes
 
             MyBase.Add(newObj, p)
             novoObj = Nothing
-            Return MotorPRI.Base.Series.ProximoNumero("M", obj.TipoDoc, obj.Serie, False) - 1
+            Return newObj.NumDoc
         End Function
 
     End Class
@@ -256,13 +258,14 @@ Public Class ContasCorrentes
     End Function
 
     ''' <summary>
-    ''' True when any history row has that type and number with a DataDoc in Ano. With no row, the
-    ''' function ends and returns False.
+    ''' True when any history row has that entity, type and number with a DataDoc in Ano. With no
+    ''' row, the function ends and returns False.
     ''' </summary>
     Public Function CheckNumDocExterno(ByVal p As MotorIIObj.Permissao, ByVal Entidade As String, ByVal NumDocExterno As String, ByVal TipoDoc As String, ByVal Ano As Integer) As Boolean
         If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Pendentes", "Visualizar", p) Then Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
-        Dim cmd As String = "Select Id from historico where year(datadoc) = " & Ano.ToString & " and TipoDoc=@TipoDoc and NumDoc =@NumDoc"
+        Dim cmd As String = "Select Id from historico where year(datadoc) = " & Ano.ToString & " and Entidade=@Entidade and TipoDoc=@TipoDoc and NumDoc =@NumDoc"
         Dim ds As DataSet = Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, cmd,
+                                                                                       New SqlClient.SqlParameter("@Entidade", If(Entidade, "")),
                                                                                        New SqlClient.SqlParameter("@TipoDoc", If(TipoDoc, "")),
                                                                                        New SqlClient.SqlParameter("@NumDoc", If(NumDocExterno, "")))
 
@@ -315,6 +318,7 @@ Public Class ContasCorrentes
         ''' call throws. The function always returns True.
         ''' </summary>
         Public Function AddAnexo(ByVal p As MotorIIObj.Permissao, ByVal anexo As MotorIIObj.Anexo)
+            If Not Permissoes.ValidaUtilizador("Pendentes", anexo.TipoDoc, "Criar", p) Then Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
             Dim objPend =
                 MotorPRI.PagamentosRecebimentos.Pendentes.Edita("000", anexo.Modulo, anexo.TipoDoc, anexo.Serie, anexo.NumDoc, 1,
                                                                 0)
@@ -327,14 +331,18 @@ Public Class ContasCorrentes
 
             InfoEmp.AbvtApl = "ERP"
             InfoEmp.Instancia = "Default"
-            InfoEmp.Utilizador = "adm"
-            InfoEmp.PwdUtilizador = "<password>"
+            InfoEmp.Utilizador = ConfigurationManager.AppSettings("Utilizador")
+            InfoEmp.PwdUtilizador = ConfigurationManager.AppSettings("Password")
             InfoEmp.LicVersaoMinima = "10.00"
             InfoEmp.VersaoPrincipal = "10.00"
 
             motor2.AbrePlataformaEmpresa(p.Empresa, ctx, InfoEmp, StdBE100.StdBETipos.EnumTipoPlataforma.tpEmpresarial)
 
-            motor2.Anexos.AdicionaAnexoSemDescricao(StdPlatBE100.StdBETipos.EnumTabelaAnexos.DocumentosVenda, path, objPend.IDHistorico)
+            Try
+                motor2.Anexos.AdicionaAnexoSemDescricao(StdPlatBE100.StdBETipos.EnumTabelaAnexos.DocumentosVenda, path, objPend.IDHistorico)
+            Finally
+                motor2.FechaPlataformaEmpresa()
+            End Try
             ' Runs only after the attachment succeeds. If adding throws, the file stays in the
             ' folder.
             IO.File.Delete(path)

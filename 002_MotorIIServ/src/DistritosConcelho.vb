@@ -4,7 +4,7 @@ Public Class DistritosConcelho
     Inherits GlobalConfig
 
     Public Sub Add(ByVal obj As MotorIIObj.DistritoConcelho, ByVal p As MotorIIObj.Permissao)
-        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Distritos", "Criar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "DistritoConcelho", "Criar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
         If Len(obj.Distrito) = 0 Then

@@ -9,6 +9,9 @@ Public Class DocCustosIntegracao
     Inherits GlobalConfig
 
     Public Function GetAll(ByVal p As Permissao) As DataSet
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "DocumentosCompra", "Consulta", p) Then
+            Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
+        End If
 
         Dim sSQL As String = String.Format("select * from V_CloudCustos")
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, sSQL)
@@ -16,6 +19,9 @@ Public Class DocCustosIntegracao
     End Function
 
     Public Function GetAllArtigos(ByVal p As Permissao) As DataSet
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "DocumentosCompra", "Consulta", p) Then
+            Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
+        End If
 
         Dim sSQL As String = String.Format("select * from V_CloudCustosArtigos")
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, sSQL)

@@ -32,6 +32,7 @@ Public Class DocumentoCompras
         doccompmotor.ModoPag = obj.ModoPag
         doccompmotor.DataDoc = obj.DataDoc
         doccompmotor.DataVenc = obj.DataVenc
+        doccompmotor.DataIntroducao = obj.DataIntroducao
         doccompmotor.CondPag = obj.CondPag
 
         If obj.Moeda <> "EUR" Then
@@ -151,7 +152,7 @@ Public Class DocumentoCompras
 
             Add(obj.getObj(), Nothing, p)
 
-            Return MotorPRI.Base.Series.ProximoNumero("C", obj.Tipodoc, obj.Serie, False) - 1
+            Return obj.NumDoc
 
         End Function
         Public Function AddArr(obj() As MotorIIObj.Flag.DocumentoCompra, ByVal p As MotorIIObj.Permissao) As List(Of Integer)
@@ -184,20 +185,23 @@ Public Class DocumentoCompras
             Dim objDocumentoCompra As New MotorIIObj.Flag.DocumentoCompra
 
             dtReader = executeReader(strSql, p)
-            Do While dtReader.Read
-                objDocumentoCompra.Tipodoc = dtReader("Tipodoc").ToString
-                objDocumentoCompra.Serie = dtReader("Serie").ToString
-                objDocumentoCompra.NumDoc = dtReader("NumDoc").ToString
+            Try
+                Do While dtReader.Read
+                    objDocumentoCompra.Tipodoc = dtReader("Tipodoc").ToString
+                    objDocumentoCompra.Serie = dtReader("Serie").ToString
+                    objDocumentoCompra.NumDoc = dtReader("NumDoc").ToString
 
 
-                objDocumentoCompra = GetOne(objDocumentoCompra.Tipodoc, objDocumentoCompra.Serie, objDocumentoCompra.NumDoc, p)
+                    objDocumentoCompra = GetOne(objDocumentoCompra.Tipodoc, objDocumentoCompra.Serie, objDocumentoCompra.NumDoc, p)
 
-                lstObjConv.Add(objDocumentoCompra)
-                objDocumentoCompra = New MotorIIObj.Flag.DocumentoCompra
-            Loop
-            If Not dtReader Is Nothing Then
-                dtReader.Close()
-            End If
+                    lstObjConv.Add(objDocumentoCompra)
+                    objDocumentoCompra = New MotorIIObj.Flag.DocumentoCompra
+                Loop
+            Finally
+                If Not dtReader Is Nothing Then
+                    dtReader.Close()
+                End If
+            End Try
             Return lstObjConv
         End Function
 
@@ -269,23 +273,29 @@ Public Class DocumentoCompras
             Dim objDocumentoCompra As New MotorIIObj.Flag.DocumentoCompra
 
             dtReader = executeReader(strSql, p)
-            Do While dtReader.Read
-                objDocumentoCompra.Tipodoc = dtReader("Tipodoc").ToString
-                objDocumentoCompra.Serie = dtReader("Serie").ToString
-                objDocumentoCompra.NumDoc = dtReader("NumDoc").ToString
+            Try
+                Do While dtReader.Read
+                    objDocumentoCompra.Tipodoc = dtReader("Tipodoc").ToString
+                    objDocumentoCompra.Serie = dtReader("Serie").ToString
+                    objDocumentoCompra.NumDoc = dtReader("NumDoc").ToString
 
 
-                objDocumentoCompra = GetOne(objDocumentoCompra.Tipodoc, objDocumentoCompra.Serie, objDocumentoCompra.NumDoc, p)
+                    objDocumentoCompra = GetOne(objDocumentoCompra.Tipodoc, objDocumentoCompra.Serie, objDocumentoCompra.NumDoc, p)
 
-                lstObjConv.Add(objDocumentoCompra)
-                objDocumentoCompra = New MotorIIObj.Flag.DocumentoCompra
-            Loop
-            dtReader.Close()
+                    lstObjConv.Add(objDocumentoCompra)
+                    objDocumentoCompra = New MotorIIObj.Flag.DocumentoCompra
+                Loop
+            Finally
+                dtReader.Close()
+            End Try
 
             Return lstObjConv
         End Function
 
         Public Function AddAnexo(ByVal p As MotorIIObj.Permissao, ByVal anexo As MotorIIObj.Anexo)
+            If Not Permissoes.ValidaUtilizador("Documentos de Compra", anexo.TipoDoc, "Criar", p) Then
+                Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
+            End If
 
             Dim DocumentoCompra As Object
             DocumentoCompra = MotorPRI.Compras.Documentos.Edita("000", anexo.TipoDoc, anexo.Serie, anexo.NumDoc)
@@ -303,15 +313,19 @@ Public Class DocumentoCompras
             With StdPlatBEConfLocal
                 .AbvtApl = "ERP"                    'mesolha do utilizador
                 .Instancia = "Default"
-                .Utilizador = "adm"
-                .PwdUtilizador = "YOUR_PASSWORD"
+                .Utilizador = ConfigurationManager.AppSettings("Utilizador")
+                .PwdUtilizador = ConfigurationManager.AppSettings("Password")
                 .LicVersaoMinima = "10.00"
                 .VersaoPrincipal = "10.00"
             End With
 
             objStdPlataforma.AbrePlataformaEmpresa(p.Empresa, objABSEmpresa, StdPlatBEConfLocal, CType(1, StdBE100.StdBETipos.EnumTipoPlataforma))
 
-            objStdPlataforma.Anexos().AdicionaAnexoSemDescricao(40, ficheiro, DocumentoCompra.id)
+            Try
+                objStdPlataforma.Anexos().AdicionaAnexoSemDescricao(40, ficheiro, DocumentoCompra.id)
+            Finally
+                objStdPlataforma.FechaPlataformaEmpresa()
+            End Try
 
             File.Delete(ficheiro)
 

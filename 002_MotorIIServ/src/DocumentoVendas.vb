@@ -134,7 +134,7 @@ Public Class DocumentoVendas
             obj.Moeda = o.Moeda
             obj.Cambio = o.Cambio
 
-            Dim ObjMoeda As BasBE100.BasBEMoeda = MotorPRI.Base.Moedas.Edita("USD")
+            Dim ObjMoeda As BasBE100.BasBEMoeda = MotorPRI.Base.Moedas.Edita(obj.Moeda)
             If Not ObjMoeda Is Nothing Then
                 ObjMoeda.Compra = obj.Cambio
                 ObjMoeda.Venda = obj.Cambio
@@ -246,7 +246,7 @@ Public Class DocumentoVendas
 
             Call Me.Add(obj.getObj(MotorPRI), Nothing, p)
 
-            Return MotorPRI.Base.Series.ProximoNumero("V", obj.Tipodoc, obj.Serie, False) - 1
+            Return obj.NumDoc
 
         End Function
 
@@ -283,19 +283,21 @@ Public Class DocumentoVendas
 
             rd = executeReader(sSQL, p)
 
-            While rd.Read
-                With o
-                    .Serie = rd("Serie").ToString
-                    .NumDoc = rd("NumDoc").ToString
-                    .Tipodoc = rd("Tipodoc").ToString
-                End With
+            Try
+                While rd.Read
+                    With o
+                        .Serie = rd("Serie").ToString
+                        .NumDoc = rd("NumDoc").ToString
+                        .Tipodoc = rd("Tipodoc").ToString
+                    End With
 
-                o = GetOne(o.Tipodoc, o.Serie, o.NumDoc, p)
-                l.Add(o)
-                o = New MotorIIObj.Flag.DocumentoVenda
-            End While
-
-            rd.Close()
+                    o = GetOne(o.Tipodoc, o.Serie, o.NumDoc, p)
+                    l.Add(o)
+                    o = New MotorIIObj.Flag.DocumentoVenda
+                End While
+            Finally
+                rd.Close()
+            End Try
 
             Return l
         End Function

@@ -3,12 +3,12 @@ Imports MotorIIObj
 Public Class GlobalConfig
     Dim plat As New StdPlatBS100.StdPlatBS
 
-    Public Sub New()
+    Shared Sub New()
         AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf CurrentDomain_AssemblyResolve
     End Sub
 
 
-    Public Function CurrentDomain_AssemblyResolve(ByVal sender As Object, ByVal args As ResolveEventArgs) As System.Reflection.Assembly
+    Public Shared Function CurrentDomain_AssemblyResolve(ByVal sender As Object, ByVal args As ResolveEventArgs) As System.Reflection.Assembly
 
         ' Try to load by filename from the configured PRIMAVERA folder
 
@@ -80,8 +80,13 @@ Public Class GlobalConfig
         Dim result As SqlClient.SqlDataReader
         con.Open()
 
-        Dim cmd As New SqlClient.SqlCommand(commandString, con)
-        result = cmd.ExecuteReader()
+        Try
+            Dim cmd As New SqlClient.SqlCommand(commandString, con)
+            result = cmd.ExecuteReader(CommandBehavior.CloseConnection)
+        Catch
+            con.Close()
+            Throw
+        End Try
         Return result
     End Function
 

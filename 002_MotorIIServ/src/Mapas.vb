@@ -56,9 +56,11 @@ Public Class Mapas
 
 
         'tabela que vem da config 
-        cnSoftwareGCP.Mapas.ImprimeListagem(New SeriesCompras().GetNumViasDoc(tipoDoc, serie, p).Tables(0).Rows(0).Item("Config").ToString, "", "W", 1, "S", msSQLList, CRPESentidoOrdenacao.crAscendente, False, True, "", False, StdBETipos.EnumGlobalCultures.gcTodassAssemblys, False, "")
-
-        cnSoftwareGCP.FechaPlataformaEmpresa()
+        Try
+            cnSoftwareGCP.Mapas.ImprimeListagem(New SeriesCompras().GetNumViasDoc(tipoDoc, serie, p).Tables(0).Rows(0).Item("Config").ToString, "", "W", 1, "S", msSQLList, CRPESentidoOrdenacao.crAscendente, False, True, "", False, StdBETipos.EnumGlobalCultures.gcTodassAssemblys, False, "")
+        Finally
+            cnSoftwareGCP.FechaPlataformaEmpresa()
+        End Try
 
 
     End Sub
@@ -116,6 +118,7 @@ Public Class Mapas
         cnSoftwareERP.Mapas.AddParametro("Serie", serie)
         cnSoftwareERP.Mapas.AddParametro("TipoDoc", tipoDoc)
         cnSoftwareERP.Mapas.AddParametro("Cliente", "")
+        cnSoftwareERP.Mapas.AddFormula("NumVia", msViaDoc)
 
 
         'Destino Disco
@@ -125,9 +128,11 @@ Public Class Mapas
 
         Dim ser As New SeriesVendas
 
-        cnSoftwareERP.Mapas.ImprimeListagem("MQuotas", "", "W", 1, "N", msSQLList, CRPESentidoOrdenacao.crAscendente, False, True, "", False, StdBETipos.EnumGlobalCultures.gcTodassAssemblys, False, "")
-
-        cnSoftwareERP.FechaPlataformaEmpresa()
+        Try
+            cnSoftwareERP.Mapas.ImprimeListagem("MQuotas", "", "W", 1, "N", msSQLList, CRPESentidoOrdenacao.crAscendente, False, True, "", False, StdBETipos.EnumGlobalCultures.gcTodassAssemblys, False, "")
+        Finally
+            cnSoftwareERP.FechaPlataformaEmpresa()
+        End Try
 
 
     End Sub
@@ -174,9 +179,11 @@ Public Class Mapas
 
         CnSoftware.Mapas.SetFileProp(CRPEExportFormat.efPDF, Caminho)
 
-        CnSoftware.Mapas.ImprimeListagem(New SeriesCCT().GetOne(TipoDoc, Serie, p).Tables(0).Rows(0).Item("Config").ToString, "", "W", 1, "S", strSql, CRPESentidoOrdenacao.crAscendente, False, True, "", False, StdBETipos.EnumGlobalCultures.gcTodassAssemblys, False, "")
-
-        CnSoftware.FechaPlataforma()
+        Try
+            CnSoftware.Mapas.ImprimeListagem(New SeriesCCT().GetOne(TipoDoc, Serie, p).Tables(0).Rows(0).Item("Config").ToString, "", "W", 1, "S", strSql, CRPESentidoOrdenacao.crAscendente, False, True, "", False, StdBETipos.EnumGlobalCultures.gcTodassAssemblys, False, "")
+        Finally
+            CnSoftware.FechaPlataforma()
+        End Try
 
     End Sub
 
@@ -218,17 +225,17 @@ Public Class Mapas
 
         str = "StringVar Nome; StringVar Morada;" & "StringVar Localidade; StringVar CodPostal; StringVar Telefone; StringVar Fax; StringVar Contribuinte; StringVar CapitalSocial; StringVar Conservatoria; StringVar Matricula;StringVar MoedaCapitalSocial;"
 
-        str = str & "Nome:='" & objEmpresa.IDNome & "'"
-        str = str & ";Morada:='" & objEmpresa.IDMorada & "'"
-        str = str & ";Localidade:='" & objEmpresa.IDLocalidade & "'"
-        str = str & ";CodPostal:='" & objEmpresa.IDCodPostal & "'"
-        str = str & ";Telefone:='" & objEmpresa.IDTelefone & "'"
-        str = str & ";Fax:='" & objEmpresa.IDFax & "'"
-        str = str & ";Contribuinte:='" & objEmpresa.IFNIF & "'"
-        str = str & ";CapitalSocial:='" & objEmpresa.ICCapitalSocial & "'"
-        str = str & ";Conservatoria:='" & objEmpresa.ICConservatoria & "'"
-        str = str & ";Matricula:='" & objEmpresa.ICMatricula & "'"
-        str = str & ";MoedaCapitalSocial:='" & objEmpresa.ICMoedaCapSocial & "'"
+        str = str & "Nome:=" & TextoFormula(objEmpresa.IDNome)
+        str = str & ";Morada:=" & TextoFormula(objEmpresa.IDMorada)
+        str = str & ";Localidade:=" & TextoFormula(objEmpresa.IDLocalidade)
+        str = str & ";CodPostal:=" & TextoFormula(objEmpresa.IDCodPostal)
+        str = str & ";Telefone:=" & TextoFormula(objEmpresa.IDTelefone)
+        str = str & ";Fax:=" & TextoFormula(objEmpresa.IDFax)
+        str = str & ";Contribuinte:=" & TextoFormula(objEmpresa.IFNIF)
+        str = str & ";CapitalSocial:=" & TextoFormula(objEmpresa.ICCapitalSocial)
+        str = str & ";Conservatoria:=" & TextoFormula(objEmpresa.ICConservatoria)
+        str = str & ";Matricula:=" & TextoFormula(objEmpresa.ICMatricula)
+        str = str & ";MoedaCapitalSocial:=" & TextoFormula(objEmpresa.ICMoedaCapSocial)
         str = str & ";"
 
         plat.Mapas.AddFormula("DadosEmpresa", str)

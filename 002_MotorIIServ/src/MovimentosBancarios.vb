@@ -15,6 +15,9 @@ Public Class MovimentosBancarios
     End Class
 
     Public Overloads Sub Add(obj As TesBEMovimentoBancario, p As Permissao)
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "MovimentosBancarios", "Criar", p) Then
+            Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
+        End If
 
         obj.Utilizador = p.Utilizador
 

@@ -40,12 +40,18 @@ Public Class OutrasRetencoes
     End Class
 
     Public Overloads Sub Add(obj As MotorIIObj.Zalrodor.OutraRetencao, p As Permissao)
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "OutrasRetencoes", "Criar", p) Then
+            Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
+        End If
 
         Dim terc As BasBEOutroTerceiro = MotorPRI.Base.OutrosTerceiros.Edita(CType(obj, MotorIIObj._OutraRetencao).Entidade)
         Dim tipRend As CblBETipoRendimento = MotorPRI.Contabilidade.TiposRendimento.Edita(CType(obj, MotorIIObj._OutraRetencao).TipoRendimento)
 
         If tipRend Is Nothing Then
             Throw New Exception("O tipo de Rendimento é inexistente !")
+        End If
+        If terc Is Nothing Then
+            Throw New Exception("O outro terceiro é inexistente !")
         End If
 
 

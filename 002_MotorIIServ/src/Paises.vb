@@ -42,7 +42,7 @@ Public Class Paises
     ''' <returns>DataSet</returns> 
     Public Overloads Function GetOne(chave As String, p As MotorIIObj.Permissao) As DataSet
 
-        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Paises", "Criar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Paises", "Visualizar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
 
@@ -56,7 +56,7 @@ Public Class Paises
     ''' <returns>DataSet</returns> 
     Public Overloads Function GetAll(p As MotorIIObj.Permissao) As DataSet
 
-        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Paises", "Criar", p) Then
+        If Not Permissoes.ValidaUtilizador("Categorias de Informação", "Paises", "Visualizar", p) Then
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
 

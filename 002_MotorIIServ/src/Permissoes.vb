@@ -19,7 +19,7 @@ Public Class Permissoes
 
             Dim empresa As String = p.Empresa
 
-            reader = SqlHelper.ExecuteReader(GlobalConfig.GetConnectionString("Empre"), CommandType.Text, "Select PermissoesVarPerfis.Operacao FROM Permissoes INNER JOIN PermissoesVarPerfis ON Permissoes.Perfil = PermissoesVarPerfis.Perfil and  (Permissoes.Empresa = @Empresa) or Permissoes.Empresa ='***'  WHERE (PermissoesVarPerfis.Atributo = @Atributo) AND (Permissoes.Utilizador = @Utilizador) and PermissoesVarPerfis.Empresa = @Empresa  and Entidade = @Entidade and  ( Operacao=@Operacao or Operacao = '---') ", New SqlParameter("@Empresa", If(empresa, String.Empty)), New SqlParameter("@Atributo", If(atributo, String.Empty)), New SqlParameter("@Utilizador", user), New SqlParameter("@Entidade", If(entidade, String.Empty)), New SqlParameter("@Operacao", If(accao, String.Empty)))
+            reader = SqlHelper.ExecuteReader(GlobalConfig.GetConnectionString("Empre"), CommandType.Text, "Select PermissoesVarPerfis.Operacao FROM Permissoes INNER JOIN PermissoesVarPerfis ON Permissoes.Perfil = PermissoesVarPerfis.Perfil and  (Permissoes.Empresa = @Empresa or Permissoes.Empresa ='***')  WHERE (PermissoesVarPerfis.Atributo = @Atributo) AND (Permissoes.Utilizador = @Utilizador) and PermissoesVarPerfis.Empresa = @Empresa  and Entidade = @Entidade and  ( Operacao=@Operacao or Operacao = '---') ", New SqlParameter("@Empresa", If(empresa, String.Empty)), New SqlParameter("@Atributo", If(atributo, String.Empty)), New SqlParameter("@Utilizador", user), New SqlParameter("@Entidade", If(entidade, String.Empty)), New SqlParameter("@Operacao", If(accao, String.Empty)))
 
             If (reader.Read()) Then
                 Dim operacao As String = ""
@@ -70,7 +70,7 @@ Public Class Permissoes
             Return ds
         End If
 
-        querystring = String.Format("Select PermissoesVarPerfis.Atributo FROM Permissoes INNER JOIN PermissoesVarPerfis ON Permissoes.Perfil = PermissoesVarPerfis.Perfil and  (Permissoes.Empresa = @Empresa) or Permissoes.Empresa ='***'  WHERE  (Permissoes.Utilizador = @Utilizador) and PermissoesVarPerfis.Empresa = @Empresa  and Entidade = '{0}' and  ( Operacao='{1}' or Operacao = '---')", "Documentos de Venda", "Visualizar")
+        querystring = String.Format("Select PermissoesVarPerfis.Atributo FROM Permissoes INNER JOIN PermissoesVarPerfis ON Permissoes.Perfil = PermissoesVarPerfis.Perfil and  (Permissoes.Empresa = @Empresa or Permissoes.Empresa ='***')  WHERE  (Permissoes.Utilizador = @Utilizador) and PermissoesVarPerfis.Empresa = @Empresa  and Entidade = '{0}' and  ( Operacao='{1}' or Operacao = '---')", "Documentos de Venda", "Visualizar")
 
         Return SqlHelper.ExecuteDataset(GlobalConfig.GetConnectionString("Empre"), CommandType.Text, querystring, New SqlParameter("@Empresa", If(p.Empresa, String.Empty)), New SqlParameter("@Utilizador", If(user, String.Empty))).Tables(0)
     End Function
@@ -85,7 +85,7 @@ Public Class Permissoes
             Return ds
         End If
 
-        querystring = String.Format("Select PermissoesVarPerfis.Atributo FROM Permissoes INNER JOIN PermissoesVarPerfis ON Permissoes.Perfil = PermissoesVarPerfis.Perfil and  (Permissoes.Empresa = @Empresa) or Permissoes.Empresa ='***'  WHERE  (Permissoes.Utilizador = @Utilizador) and PermissoesVarPerfis.Empresa = @Empresa  and Entidade = '{0}' and  ( Operacao='{1}' or Operacao = '---')", "Documentos de Compra", "Visualizar")
+        querystring = String.Format("Select PermissoesVarPerfis.Atributo FROM Permissoes INNER JOIN PermissoesVarPerfis ON Permissoes.Perfil = PermissoesVarPerfis.Perfil and  (Permissoes.Empresa = @Empresa or Permissoes.Empresa ='***')  WHERE  (Permissoes.Utilizador = @Utilizador) and PermissoesVarPerfis.Empresa = @Empresa  and Entidade = '{0}' and  ( Operacao='{1}' or Operacao = '---')", "Documentos de Compra", "Visualizar")
 
         Return SqlHelper.ExecuteDataset(GlobalConfig.GetConnectionString("Empre"), CommandType.Text, querystring, New SqlParameter("@Empresa", If(p.Empresa, String.Empty)), New SqlParameter("@Utilizador", If(user, String.Empty))).Tables(0)
     End Function

@@ -32,11 +32,17 @@ Public Class TipoDocumentosCCT
     End Function
 
     Public Function GetAllCCCPendentes(ByVal UnidadeExploracao As String, ByVal p As Permissao)
+        If Not MotorIIServ.Permissoes.ValidaUtilizador("Categorias de Informação", "DocumentosCCT", "Consulta", p) Then
+            Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
+        End If
         Dim query As String = "SELECT     Documento, Descricao FROM DocumentosCCT WHERE     (Clientes = 1) AND (Fornecedores = 0) AND (LimiteCredito = 1) AND (CDU_UEDCC like '%' + @UnidadeExploracao + '%')"
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, query, New SqlParameter("@UnidadeExploracao", If(UnidadeExploracao, String.Empty)))
     End Function
 
     Public Function GetAllSeriesTipoDocumentosCCT(ByVal Documento As String, ByVal p As Permissao)
+        If Not MotorIIServ.Permissoes.ValidaUtilizador("Categorias de Informação", "DocumentosCCT", "Consulta", p) Then
+            Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
+        End If
         Dim query As String = "select serie,Descricao from seriescct where TipoDoc=@TipoDoc and SerieInactiva=0 order by Ordem"
         Return SqlHelper.ExecuteDataset(GetConnectionString(p.Empresa), CommandType.Text, query, New SqlParameter("@TipoDoc", If(Documento, String.Empty)))
     End Function
