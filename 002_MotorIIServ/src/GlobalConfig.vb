@@ -76,18 +76,8 @@ Public Class GlobalConfig
     End Function
 
     Protected Function executeReader(ByVal commandString As String, ByVal p As Permissao) As SqlClient.SqlDataReader
-        Dim con As New SqlClient.SqlConnection(GetConnectionString(p.Empresa))
-        Dim result As SqlClient.SqlDataReader
-        con.Open()
-
-        Try
-            Dim cmd As New SqlClient.SqlCommand(commandString, con)
-            result = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-        Catch
-            con.Close()
-            Throw
-        End Try
-        Return result
+        ' The reader owns its connection: closing it closes the connection.
+        Return Microsoft.ApplicationBlocks.Data.SqlHelper.ExecuteReader(GetConnectionString(p.Empresa), CommandType.Text, commandString)
     End Function
 
 

@@ -60,7 +60,7 @@ Namespace System.Data.SqlClient
             Return New SqlDataReader(_command.ExecuteReader())
         End Function
 
-        Public Function ExecuteReader(behavior As CommandBehavior) As SqlDataReader
+        Friend Function ExecuteReader(behavior As CommandBehavior) As SqlDataReader
             Return New SqlDataReader(_command.ExecuteReader(behavior))
         End Function
     End Class
