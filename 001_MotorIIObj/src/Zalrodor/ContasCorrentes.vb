@@ -10,9 +10,7 @@ Namespace Zalrodor
         Public Linhas As LinhaContasCorrentes()
 
         Public Overrides Function getObj() As CctBEPendente
-            Dim obj As CctBEPendente = MyBase.getObj()
-
-            Return obj
+            Return MyBase.getObj()
         End Function
 
     End Class
