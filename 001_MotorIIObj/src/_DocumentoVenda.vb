@@ -249,10 +249,10 @@ Public Class _DocumentoVenda
     ''' </summary>
     Property MotivoEmissao As String
         Get
-            Return CType(Me._obj, VndBE100.VndBEDocumentoVenda).MotivoEmissao
+            Return Me._obj.MotivoEmissao
         End Get
         Set(ByVal Value As String)
-            CType(Me._obj, VndBE100.VndBEDocumentoVenda).MotivoEmissao = Value
+            Me._obj.MotivoEmissao = Value
         End Set
     End Property
 
