@@ -44,8 +44,8 @@ Public Class OutrasRetencoes
             Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
         End If
 
-        Dim terc As BasBEOutroTerceiro = MotorPRI.Base.OutrosTerceiros.Edita(CType(obj, MotorIIObj._OutraRetencao).Entidade)
-        Dim tipRend As CblBETipoRendimento = MotorPRI.Contabilidade.TiposRendimento.Edita(CType(obj, MotorIIObj._OutraRetencao).TipoRendimento)
+        Dim terc As BasBEOutroTerceiro = MotorPRI.Base.OutrosTerceiros.Edita(obj.Entidade)
+        Dim tipRend As CblBETipoRendimento = MotorPRI.Contabilidade.TiposRendimento.Edita(obj.TipoRendimento)
 
         If tipRend Is Nothing Then
             Throw New Exception("O tipo de Rendimento é inexistente !")
@@ -55,7 +55,7 @@ Public Class OutrasRetencoes
         End If
 
 
-        If (CType(obj, MotorIIObj._OutraRetencao).TipoEntidade = "C") Then CType(obj, MotorIIObj._OutraRetencao).TipoEntidade = "R"
+        If (obj.TipoEntidade = "C") Then obj.TipoEntidade = "R"
         Dim outraRetencao As BasBEOutraRetencao = obj.getObj750
         outraRetencao.TipoEntidadeRetencao = tipRend.TipoEntidadeRec
         If (outraRetencao.TipoEntidadeRetencao = Nothing) Then outraRetencao.TipoEntidadeRetencao = tipRend.TipoEntidadePag
@@ -72,9 +72,9 @@ Public Class OutrasRetencoes
 
         outraRetencao.TipoPrazo = 2
 
-        outraRetencao.TipoValor = If(CType(obj, MotorIIObj._OutraRetencao).TipoValor, 1, 0)
+        outraRetencao.TipoValor = If(obj.TipoValor, 1, 0)
 
-        MotorPRI.PagamentosRecebimentos.OutrasRetencoes.RemoveEntidade(CType(obj, MotorIIObj._OutraRetencao).TipoEntidade, CType(obj, MotorIIObj._OutraRetencao).Entidade)
+        MotorPRI.PagamentosRecebimentos.OutrasRetencoes.RemoveEntidade(obj.TipoEntidade, obj.Entidade)
         MotorPRI.PagamentosRecebimentos.OutrasRetencoes.Actualiza(outraRetencao)
 
     End Sub

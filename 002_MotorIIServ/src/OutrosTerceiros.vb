@@ -30,7 +30,7 @@ Public Class OutrosTerceiros
 
         MotorPRI.Base.OutrosTerceiros.Actualiza(terc)
 
-        executeCommandNonQuery(String.Format("INSERT INTO [CnfTabLigCBL] ([Tabela],[Ano],[Plano],[Entidade],[Coluna],[Conta])VALUES({0},{1},'{2}','{3}',{4},{5})", 3, GetAnoContabilistico(p), "001", Replace(obj.Terceiro, "'", "''"), CInt(1), 0), p)
+        executeCommandNonQuery(String.Format("INSERT INTO [CnfTabLigCBL] ([Tabela],[Ano],[Plano],[Entidade],[Coluna],[Conta])VALUES({0},{1},'{2}','{3}',{4},{5})", 3, GetAnoContabilistico(p), "001", Replace(obj.Terceiro, "'", "''"), 1, 0), p)
 
     End Sub
 
