@@ -188,7 +188,7 @@ Public Class Artigos
             If String.IsNullOrEmpty(obj.IVA) Then obj.IVA = "00"
             If String.IsNullOrEmpty(obj.UnidadeBase) Then obj.UnidadeBase = "UN"
 
-            Dim objArtigo As New BasBE100.BasBEArtigo
+            Dim objArtigo As BasBE100.BasBEArtigo
             ' The stored item is loaded so that fields not mapped below keep their current
             ' values.
             objArtigo = MotorPRI.Base.Artigos.Edita(obj.Artigo)
@@ -242,7 +242,7 @@ Public Class Artigos
         ''' unit.
         ''' </summary>
         Public Overloads Function GetOneObj(artigo As String, p As MotorIIObj.Permissao) As MotorIIObj.Flag.Artigo
-            Dim oArt As New BasBE100.BasBEArtigo
+            Dim oArt As BasBE100.BasBEArtigo
             oArt = MyBase.GetOneObj(artigo, p)
             If oArt Is Nothing Then Throw New Exception("O artigo não existe!")
             Dim oFl As New MotorIIObj.Flag.Artigo

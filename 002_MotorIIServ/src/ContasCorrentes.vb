@@ -104,7 +104,7 @@ Public Class ContasCorrentes
                     For repLin As Integer = 0 To lstReparticao.Count - 1
                         Dim rep As Double = lstReparticao.Item(repLin).Reparticao
                         Dim ctoRep As String = lstReparticao.Item(repLin).CentroCusto
-                        Dim newLin As New CctBE100.CctBELinhaPendente
+                        Dim newLin As CctBE100.CctBELinhaPendente
                         Dim valorTotalLin As Object
 
                         ' The stored shares are used as given. Example: incidence 200 with keys 60
@@ -234,7 +234,6 @@ Public Class ContasCorrentes
             Logs.InsereLog2(obj.TipoDoc + "_" + obj.Serie + "_" + obj.Entidade + " -  MyBase.Add  ")
 
             MyBase.Add(newObj, p)
-            novoObj = Nothing
             Return newObj.NumDoc
         End Function
 
@@ -322,7 +321,6 @@ Public Class ContasCorrentes
             Dim objPend =
                 MotorPRI.PagamentosRecebimentos.Pendentes.Edita("000", anexo.Modulo, anexo.TipoDoc, anexo.Serie, anexo.NumDoc, 1,
                                                                 0)
-            Dim guidStr As String = Guid.NewGuid().ToString()
             Dim path As String = CaminhoAnexo(ConfigurationManager.AppSettings("AnexoPath"), anexo.FileName)
 
             Dim motor2 As New StdPlatBS100.StdPlatBS

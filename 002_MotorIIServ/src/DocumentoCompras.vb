@@ -231,8 +231,8 @@ Public Class DocumentoCompras
             objRetorno.DataIntroducao = objCompra.DataIntroducao
 
 
-            Dim objLinhaCompra As New CmpBE100.CmpBELinhaDocumentoCompra
-            Dim objFlagLinhaCompra As New MotorIIObj.Flag.LinhaDocumentoCompra
+            Dim objLinhaCompra As CmpBE100.CmpBELinhaDocumentoCompra
+            Dim objFlagLinhaCompra As MotorIIObj.Flag.LinhaDocumentoCompra
             Dim num As Integer = objCompra.Linhas.NumItens
 
 
@@ -300,7 +300,6 @@ Public Class DocumentoCompras
             Dim DocumentoCompra As Object
             DocumentoCompra = MotorPRI.Compras.Documentos.Edita("000", anexo.TipoDoc, anexo.Serie, anexo.NumDoc)
 
-            Dim guidAnexo As String = Guid.NewGuid().ToString()
             Dim ficheiro As String = $"{ConfigurationManager.AppSettings("AnexoPath")}\\{anexo.FileName}"
             If Not FicheiroDentroDaPasta(ConfigurationManager.AppSettings("AnexoPath"), anexo.FileName) Then
                 Throw New Exception("O nome do ficheiro não é válido.")

@@ -145,8 +145,6 @@ Public Class DocumentoVendas
         '**** ACTUALIZA O CABEÇALHO DO DOCUMENTO *******
         obj.CondPag = CondPag
 
-        Dim obsIC As String = ""
-
         obj.HoraDefinida = False
 
         obj.DataDoc = New Date(obj.DataDoc.Year, obj.DataDoc.Month, obj.DataDoc.Day, 0, 0, 0)
@@ -304,7 +302,7 @@ Public Class DocumentoVendas
 
         Public Shadows Function GetOne(ByVal TipoDoc As String, ByVal Serie As String, ByVal NumDoc As Integer, ByVal p As Permissao) As MotorIIObj.Flag.DocumentoVenda
 
-            Dim tObj As New VndBE100.VndBEDocumentoVenda
+            Dim tObj As VndBE100.VndBEDocumentoVenda
             Dim tDoc As New MotorIIObj.Flag.DocumentoVenda
 
             tObj = MyBase.GetOne(TipoDoc, Serie, NumDoc, p)
@@ -328,8 +326,8 @@ Public Class DocumentoVendas
                 .Morada2 = tObj.Morada2
             End With
 
-            Dim tLin1 As New VndBE100.VndBELinhaDocumentoVenda
-            Dim tLin As New MotorIIObj.Flag.LinhaDocumentoVenda
+            Dim tLin1 As VndBE100.VndBELinhaDocumentoVenda
+            Dim tLin As MotorIIObj.Flag.LinhaDocumentoVenda
             Dim j As Integer = tObj.Linhas.NumItens
             Dim l(j - 1) As MotorIIObj.Flag.LinhaDocumentoVenda
 

@@ -20,7 +20,6 @@ Public Class DocumentosLiq
 
 
         Dim tbl As CctBE100.CctBEPendente
-        Dim TodosPendentes As New ArrayList
         Dim dataLiq As Date = obj.DataDoc
 
         obj.ValorRec = 0

@@ -12,9 +12,8 @@ Public Class GlobalConfig
 
         ' Try to load by filename from the configured PRIMAVERA folder
 
-        Dim paramSearchFilename As String = ""
-        Dim objAssemblyName As System.Reflection.AssemblyName = New System.Reflection.AssemblyName
-        objAssemblyName = New System.Reflection.AssemblyName(args.Name)
+        Dim paramSearchFilename As String
+        Dim objAssemblyName As New System.Reflection.AssemblyName(args.Name)
         paramSearchFilename = System.Configuration.ConfigurationManager.AppSettings. _
             Item("PRIMAVERA_FOLDER").ToString & objAssemblyName.Name & ".dll"
         If System.IO.File.Exists(paramSearchFilename) Then

@@ -74,9 +74,7 @@ Public Class Mapas
 
         Try
 
-            Dim x As Object
-
-            x = MotorPRI.Vendas.Documentos.ImprimeDocumento(tipoDoc, serie, numdoc, "000", numVia, "", False, nomeFicheiro, 1)
+            MotorPRI.Vendas.Documentos.ImprimeDocumento(tipoDoc, serie, numdoc, "000", numVia, "", False, nomeFicheiro, 1)
 
         Catch ex As Exception
 
@@ -125,8 +123,6 @@ Public Class Mapas
         cnSoftwareERP.Mapas.Destino = CRPEExportDestino.edFicheiro
 
         cnSoftwareERP.Mapas.SetFileProp(CRPEExportFormat.efPDF, caminho)
-
-        Dim ser As New SeriesVendas
 
         Try
             cnSoftwareERP.Mapas.ImprimeListagem("MQuotas", "", "W", 1, "N", msSQLList, CRPESentidoOrdenacao.crAscendente, False, True, "", False, StdBETipos.EnumGlobalCultures.gcTodassAssemblys, False, "")
