@@ -11,18 +11,18 @@ Public Class ContasCorrentes
         ''' value is the number the saved document got.
         ''' </summary>
         Public Overloads Function Add(ByVal obj As MotorIIObj.Zalrodor.ContasCorrentes, ByVal p As MotorIIObj.Permissao, ByVal motor As ErpBS100.ErpBS) As Integer
-            Dim consulta As String = ""
+            Dim contaRubrica As String = ""
             ' The keys are read for the server's current year, not the document date's year.
             Dim ano As Integer = Date.Now.Year
-            Dim cmdReparticoes As String = "Select Conta FROM [dbo].[CnfTabLigCBL] where Tabela=3 and Coluna=1 and Ano=" + ano.ToString() + " and Entidade ='" & Replace(obj.Entidade, "'", "''") & "' "
-            Dim ReaderTabContas As SqlClient.SqlDataReader = executeReader(cmdReparticoes, p)
+            Dim cmdTabContas As String = "Select Conta FROM [dbo].[CnfTabLigCBL] where Tabela=3 and Coluna=1 and Ano=" + ano.ToString() + " and Entidade ='" & Replace(obj.Entidade, "'", "''") & "' "
+            Dim ReaderTabContas As SqlClient.SqlDataReader = executeReader(cmdTabContas, p)
 
-            Logs.InsereLog2(obj.TipoDoc + "_" + obj.Serie + "_" + obj.Entidade + " -  CnfTabLigCBL  " + consulta)
+            Logs.InsereLog2(obj.TipoDoc + "_" + obj.Serie + "_" + obj.Entidade + " -  CnfTabLigCBL  " + contaRubrica)
 
             ReaderTabContas.Close()
 
-            Dim strLetraRep As String = "Select  centrocusto, reparticao From Reparticoes Where ChvRep = '" & Replace(obj.Entidade, "'", "''") & "' AND Ano = " + ano.ToString()
-            Dim ReaderRep As SqlClient.SqlDataReader = executeReader(strLetraRep, p)
+            Dim cmdReparticoes As String = "Select  centrocusto, reparticao From Reparticoes Where ChvRep = '" & Replace(obj.Entidade, "'", "''") & "' AND Ano = " + ano.ToString()
+            Dim ReaderRep As SqlClient.SqlDataReader = executeReader(cmdReparticoes, p)
             Dim lstReparticao As New List(Of MotorIIObj.ChavesReparticao)
 
             While ReaderRep.Read()
@@ -38,15 +38,15 @@ Public Class ContasCorrentes
             ' Keeps the dates, number, currency and rate before newObj is modified. They are
             ' written back after PreencheDadosRelacionados, so values that call sets for these
             ' fields are replaced.
-            Dim novoObj As New CctBE100.CctBEPendente
+            Dim objOriginal As New CctBE100.CctBEPendente
 
             ' Passing through ToShortDateString drops the time of day from each date.
-            novoObj.DataIntroducao = newObj.DataIntroducao.ToShortDateString()
-            novoObj.DataDoc = newObj.DataDoc.ToShortDateString()
-            novoObj.DataVenc = newObj.DataVenc.ToShortDateString()
-            novoObj.NumDoc = newObj.NumDoc
-            novoObj.Moeda = newObj.Moeda
-            novoObj.Cambio = newObj.Cambio
+            objOriginal.DataIntroducao = newObj.DataIntroducao.ToShortDateString()
+            objOriginal.DataDoc = newObj.DataDoc.ToShortDateString()
+            objOriginal.DataVenc = newObj.DataVenc.ToShortDateString()
+            objOriginal.NumDoc = newObj.NumDoc
+            objOriginal.Moeda = newObj.Moeda
+            objOriginal.Cambio = newObj.Cambio
 
             obj.ValorTotal = 0
             newObj.TipoEntidade = obj.TipoEntidade
@@ -84,12 +84,12 @@ Public Class ContasCorrentes
             Dim consultaRubrica As String = "select Rubrica, Iva, ContaCBL from dbo.RubricasCCT where Rubrica ='" + Replace(obj.Linhas(0).Rubrica, "'", "''") + "'"
             Dim ReaderRubrica As SqlClient.SqlDataReader = executeReader(consultaRubrica, p)
 
-            ' The last row wins. With no row, iva stays empty and consulta stays as it was.
+            ' The last row wins. With no row, iva stays empty and contaRubrica stays as it was.
             ' GetString throws on a NULL Iva or ContaCBL.
             Try
                 While ReaderRubrica.Read()
                     iva = ReaderRubrica.GetString(1)
-                    consulta = ReaderRubrica.GetString(2)
+                    contaRubrica = ReaderRubrica.GetString(2)
                 End While
             Finally
                 ReaderRubrica.Close()
@@ -126,31 +126,31 @@ Public Class ContasCorrentes
                         Else
                             ' When the line's VAT code differs from the rubric's, a rubric whose
                             ' code contains both the first rubric and this code is used. Its
-                            ' non-empty ContaCBL replaces consulta for this line, for later lines
-                            ' and for newObj.ContaCBL.
+                            ' non-empty ContaCBL replaces contaRubrica for this line, for later
+                            ' lines and for newObj.ContaCBL.
                             If iva <> obj.Linhas(i).CodIva Then
 
                                 consultaRubrica = ""
-                                Dim cmdMotorRubOuro As String = "select Rubrica, ContaCBL from dbo.RubricasCCT where Rubrica like '%" + Replace(obj.Linhas(0).Rubrica, "'", "''") + "%" + Replace(obj.Linhas(i).CodIva, "'", "''") + "%'"
-                                Dim ReaderRubOuro As SqlClient.SqlDataReader = executeReader(cmdMotorRubOuro, p)
-                                While ReaderRubOuro.Read()
-                                    consultaRubrica = ReaderRubOuro.GetString(0)
-                                    If Not ReaderRubOuro.IsDBNull(1) AndAlso ReaderRubOuro.GetString(1) <> "" Then
-                                        consulta = ReaderRubOuro.GetString(1)
+                                Dim cmdRubricaIva As String = "select Rubrica, ContaCBL from dbo.RubricasCCT where Rubrica like '%" + Replace(obj.Linhas(0).Rubrica, "'", "''") + "%" + Replace(obj.Linhas(i).CodIva, "'", "''") + "%'"
+                                Dim ReaderRubricaIva As SqlClient.SqlDataReader = executeReader(cmdRubricaIva, p)
+                                While ReaderRubricaIva.Read()
+                                    consultaRubrica = ReaderRubricaIva.GetString(0)
+                                    If Not ReaderRubricaIva.IsDBNull(1) AndAlso ReaderRubricaIva.GetString(1) <> "" Then
+                                        contaRubrica = ReaderRubricaIva.GetString(1)
                                     End If
                                 End While
 
-                                ReaderRubOuro.Close()
+                                ReaderRubricaIva.Close()
 
                                 ' VAT is taken out of a VAT-inclusive total: total × rate / (100 +
                                 ' rate). Example: total 123 with code "23" gives 23.00 VAT and
                                 ' 100.00 incidence. "6" becomes "06"; a code that is no number, such
                                 ' as "ND", counts as rate 0.
-                                Dim taxaIvaInteger As String = (obj.Linhas(i).CodIva.ToString()).PadLeft(2, "0"c)
-                                Dim AlicIvaDbl As Double = Val(taxaIvaInteger)
+                                Dim codIvaLinha As String = (obj.Linhas(i).CodIva.ToString()).PadLeft(2, "0"c)
+                                Dim AlicIvaDbl As Double = Val(codIvaLinha)
                                 Dim valorIva As Object = Math.Round(valorTotalLin * (AlicIvaDbl / (100 + AlicIvaDbl)), 2)
                                 Dim Incidencia As Object = Math.Round(valorTotalLin - valorIva, 2)
-                                newLin.CodIva = taxaIvaInteger
+                                newLin.CodIva = codIvaLinha
                                 newLin.ValorIva = valorIva
                                 newLin.Incidencia = Incidencia
 
@@ -171,9 +171,9 @@ Public Class ContasCorrentes
                             End If
                         End If
                         alicIva = Val(obj.Linhas(i).CodIva)
-                        newLin.CBLContaLigacaoGeral = consulta
+                        newLin.CBLContaLigacaoGeral = contaRubrica
                         If Not motorBaseRubrica.Vazia Then
-                            newLin.CBLContaLigacaoGeral = consulta
+                            newLin.CBLContaLigacaoGeral = contaRubrica
                         End If
                         newObj.Linhas.Insere(newLin)
 
@@ -192,11 +192,11 @@ Public Class ContasCorrentes
                     newLin.TaxaProRata = 0
                     newLin.PercIvaDedutivel = 0
 
-                    newLin.CBLContaLigacaoGeral = consulta
+                    newLin.CBLContaLigacaoGeral = contaRubrica
                     If Not motorBaseRubrica.Vazia Then
                         ' When the rubric exists, the general account is its Rubrica value
                         ' followed by ContaCBL.
-                        newLin.CBLContaLigacaoGeral = motorBaseRubrica.Valor(0) + consulta
+                        newLin.CBLContaLigacaoGeral = motorBaseRubrica.Valor(0) + contaRubrica
                     End If
                     newObj.Linhas.Insere(newLin)
                 End If
@@ -220,16 +220,16 @@ Public Class ContasCorrentes
 
             Logs.InsereLog2(obj.TipoDoc + "_" + obj.Serie + "_" + obj.Entidade + " -  preenchedadosrelacionados  ")
 
-            newObj.DataDoc = novoObj.DataDoc.ToShortDateString()
-            newObj.DataVenc = novoObj.DataVenc.ToShortDateString()
-            newObj.DataIntroducao = novoObj.DataIntroducao.ToShortDateString()
-            newObj.NumDoc = novoObj.NumDoc
+            newObj.DataDoc = objOriginal.DataDoc.ToShortDateString()
+            newObj.DataVenc = objOriginal.DataVenc.ToShortDateString()
+            newObj.DataIntroducao = objOriginal.DataIntroducao.ToShortDateString()
+            newObj.NumDoc = objOriginal.NumDoc
 
-            If novoObj.Moeda <> "EUR" Then
-                newObj.Moeda = novoObj.Moeda
-                newObj.Cambio = novoObj.Cambio
+            If objOriginal.Moeda <> "EUR" Then
+                newObj.Moeda = objOriginal.Moeda
+                newObj.Cambio = objOriginal.Cambio
             End If
-            newObj.ContaCBL = consulta
+            newObj.ContaCBL = contaRubrica
 
             Logs.InsereLog2(obj.TipoDoc + "_" + obj.Serie + "_" + obj.Entidade + " -  MyBase.Add  ")
 
