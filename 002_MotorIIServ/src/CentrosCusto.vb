@@ -20,31 +20,31 @@ Public Class CentrosCusto
         ''' year given, only that year is created. Creating checks "Criar", updating "Modificar".
         ''' </summary>
         Public Overloads Sub Add(obj As MotorIIObj.Zalrodor.CentroCusto, p As MotorIIObj.Permissao)
-            Dim oNN As CblBE100.CblBECentroCusto = obj.getObj750
-            oNN.TipoConta = "M"
+            Dim centroCusto As CblBE100.CblBECentroCusto = obj.getObj750
+            centroCusto.TipoConta = "M"
             If String.IsNullOrEmpty(obj.Ano) Then
-                Dim Ano As Integer = MotorPRI.Contabilidade.ExerciciosCBL.DaPrimeiroAno()
-                Dim AnoMais As Integer = MotorPRI.Contabilidade.ExerciciosCBL.DaUltimoAno()
-                For i As Integer = Ano To AnoMais
+                Dim primeiroAno As Integer = MotorPRI.Contabilidade.ExerciciosCBL.DaPrimeiroAno()
+                Dim ultimoAno As Integer = MotorPRI.Contabilidade.ExerciciosCBL.DaUltimoAno()
+                For i As Integer = primeiroAno To ultimoAno
                     If i > 2011 Then
-                        ' oNN is reused for each year and only Ano changes, so every year gets
-                        ' the same centre data.
-                        oNN.Ano = i
-                        If MotorPRI.Contabilidade.CentrosCusto.Existe(oNN.Ano, obj.Centro) Then
+                        ' centroCusto is reused for each year and only Ano changes, so every
+                        ' year gets the same centre data.
+                        centroCusto.Ano = i
+                        If MotorPRI.Contabilidade.CentrosCusto.Existe(centroCusto.Ano, obj.Centro) Then
                             If Permissoes.ValidaUtilizador("Categorias de Informação", "PlanoCentros", "Modificar", p) = False Then Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
-                            Dim o750EDIT As CblBE100.CblBECentroCusto
-                            o750EDIT = MotorPRI.Contabilidade.CentrosCusto.Edita(oNN.Ano, obj.Centro)
-                            o750EDIT.Ano = oNN.Ano
-                            o750EDIT.Centro = obj.Centro
-                            o750EDIT.Descricao = obj.Descricao
-                            MotorPRI.Contabilidade.CentrosCusto.Actualiza(o750EDIT)
+                            Dim centroExistente As CblBE100.CblBECentroCusto
+                            centroExistente = MotorPRI.Contabilidade.CentrosCusto.Edita(centroCusto.Ano, obj.Centro)
+                            centroExistente.Ano = centroCusto.Ano
+                            centroExistente.Centro = obj.Centro
+                            centroExistente.Descricao = obj.Descricao
+                            MotorPRI.Contabilidade.CentrosCusto.Actualiza(centroExistente)
                         Else
-                            MyBase.Add(oNN, p)
+                            MyBase.Add(centroCusto, p)
                         End If
                     End If
                 Next
             Else
-                MyBase.Add(oNN, p)
+                MyBase.Add(centroCusto, p)
             End If
         End Sub
 
@@ -74,12 +74,12 @@ Public Class CentrosCusto
         ''' </summary>
         Public Overloads Function GetOne(obj As MotorIIObj.Zalrodor.CentroCusto, p As MotorIIObj.Permissao) As MotorIIObj.Zalrodor.CentroCusto
             If Permissoes.ValidaUtilizador("Categorias de Informação", "PlanoCentros", "Modificar", p) = False Then Throw New Exception("O utilizador autenticado não possui permissões para realizar a operação desejada!")
-            Dim o750 As CblBE100.CblBECentroCusto
-            o750 = MotorPRI.Contabilidade.CentrosCusto.Edita(obj.Ano, obj.Centro)
-            If o750 Is Nothing Then
+            Dim centroExistente As CblBE100.CblBECentroCusto
+            centroExistente = MotorPRI.Contabilidade.CentrosCusto.Edita(obj.Ano, obj.Centro)
+            If centroExistente Is Nothing Then
                 Return Nothing
             Else
-                obj.Descricao = o750.Descricao
+                obj.Descricao = centroExistente.Descricao
                 Return obj
             End If
         End Function
