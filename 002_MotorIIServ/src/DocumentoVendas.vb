@@ -54,9 +54,9 @@ Public Class DocumentoVendas
 
         End With
 
-        Dim cntcly As Object = MotorPRI.Base.Clientes.Edita(obj.Entidade)
-        If Not IsDBNull(cntcly) And Not cntcly Is Nothing Then
-            Dim cmorada As Object = cntcly.Morada2
+        Dim cliente As Object = MotorPRI.Base.Clientes.Edita(obj.Entidade)
+        If Not IsDBNull(cliente) And Not cliente Is Nothing Then
+            Dim cmorada As Object = cliente.Morada2
             If Not String.IsNullOrEmpty(cmorada) And String.IsNullOrEmpty(obj.Morada2) Then
                 obj.Morada2 = cmorada
             End If

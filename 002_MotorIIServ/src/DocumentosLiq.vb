@@ -19,7 +19,7 @@ Public Class DocumentosLiq
         End If
 
 
-        Dim tbl As CctBE100.CctBEPendente
+        Dim pendente As CctBE100.CctBEPendente
         Dim dataLiq As Date = obj.DataDoc
 
         obj.ValorRec = 0
@@ -41,8 +41,8 @@ Public Class DocumentosLiq
             l.CambioMBaseDocOrig = 1
             l.CambioMAltDocOrig = 1
             '************************************************
-            tbl = MotorPRI.PagamentosRecebimentos.Pendentes.Edita(l.FilialOrig, l.ModuloOrig, l.TipoDocOrig, l.SerieOrig, l.NumDocOrig, 1, 0)
-            If tbl Is Nothing Then Throw New Exception(String.Format("Não existe o pendente do Documento TipoDoc={0},Serie={1},NumDoc={2}", l.TipoDocOrig, l.SerieOrig, l.NumDocOrig))
+            pendente = MotorPRI.PagamentosRecebimentos.Pendentes.Edita(l.FilialOrig, l.ModuloOrig, l.TipoDocOrig, l.SerieOrig, l.NumDocOrig, 1, 0)
+            If pendente Is Nothing Then Throw New Exception(String.Format("Não existe o pendente do Documento TipoDoc={0},Serie={1},NumDoc={2}", l.TipoDocOrig, l.SerieOrig, l.NumDocOrig))
 
             '************************************************
             If l.ModuloOrig = "C" Then l.TipoEntidade = "F"
@@ -50,13 +50,13 @@ Public Class DocumentosLiq
             ' nao passa tudo recebe porque se recebes mais que um documento o valor fica acumulado
             ' no cabeçalho da liquidação e da erro quando envias se as contas correntes não estiverem parametrizadas a 1 to 1
             '************************************************
-            l.TipoConta = tbl.TipoConta
+            l.TipoConta = pendente.TipoConta
             'SE FOR PENDENTE DE RECIBO OU RECIBO
             If l.ModuloOrig = "M" Or l.ModuloOrig = "C" Then
                 obj.ValorRec -= (l.ValorRec - l.ValorDesconto)
-                l.ValorOrig = tbl.ValorTotal * (-1)
+                l.ValorOrig = pendente.ValorTotal * (-1)
                 l.ValorRec = (l.ValorRec - l.ValorDesconto) * (-1)
-                l.ValorPend = (tbl.ValorPendente + l.ValorRec + l.ValorDesconto) * (-1)
+                l.ValorPend = (pendente.ValorPendente + l.ValorRec + l.ValorDesconto) * (-1)
                 l.ValorRecMoedaOrig = l.ValorRec
                 l.ValorDescMoedaOrig = l.ValorDesconto
             End If
@@ -66,16 +66,16 @@ Public Class DocumentosLiq
 
                 If MotorPRI.Vendas.TabVendas.Edita(l.TipoDocOrig).PagarReceber = "P" Then
                     obj.ValorRec -= (l.ValorRec - l.ValorDesconto)
-                    l.ValorOrig = tbl.ValorTotal * (-1)
+                    l.ValorOrig = pendente.ValorTotal * (-1)
                     l.ValorRec = (l.ValorRec - l.ValorDesconto) * (-1)
-                    l.ValorPend = (tbl.ValorPendente + l.ValorRec + l.ValorDesconto) * (-1)
+                    l.ValorPend = (pendente.ValorPendente + l.ValorRec + l.ValorDesconto) * (-1)
                     l.ValorRecMoedaOrig = l.ValorRec
                     l.ValorDescMoedaOrig = l.ValorDesconto
                 Else
                     obj.ValorRec += (l.ValorRec - l.ValorDesconto)
-                    l.ValorOrig = tbl.ValorTotal
+                    l.ValorOrig = pendente.ValorTotal
                     l.ValorRec = l.ValorRec - l.ValorDesconto
-                    l.ValorPend = tbl.ValorPendente - l.ValorRec - l.ValorDesconto
+                    l.ValorPend = pendente.ValorPendente - l.ValorRec - l.ValorDesconto
                     l.ValorRecMoedaOrig = l.ValorRec
                     l.ValorDescMoedaOrig = l.ValorDesconto
                 End If

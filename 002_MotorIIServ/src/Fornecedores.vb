@@ -180,28 +180,28 @@ Public Class Fornecedores
         If Not lista.Vazia() Then
 
             lista.Inicio()
-            Dim cst As BasBE100.BasBEFornecedor
-            cst = MotorPRI.Base.Fornecedores.Edita(lista.Valor(0))
+            Dim fornecedor As BasBE100.BasBEFornecedor
+            fornecedor = MotorPRI.Base.Fornecedores.Edita(lista.Valor(0))
 
-            If cst Is Nothing Then
+            If fornecedor Is Nothing Then
                 Return Nothing
             Else
                 With obj
-                    .Fornecedor = cst.Fornecedor
-                    .CodigoPostal = cst.CodigoPostal
-                    .CondPag = cst.CondPag
-                    .DataCriacao = cst.DataCriacao
-                    .Localidade = cst.Localidade
-                    .LocalidadeCodigoPostal = cst.LocalidadeCodigoPostal
-                    .LocalOperacao = cst.LocalOperacao
-                    .Fax = cst.Fax
-                    .ModoPag = cst.ModoPag
-                    .Morada = cst.Morada
-                    .Nome = cst.Nome
-                    .NumContribuinte = cst.NumContribuinte
-                    .Pais = cst.Pais
-                    .Telefone = cst.Telefone
-                    .TipoMercado = cst.TipoMercado
+                    .Fornecedor = fornecedor.Fornecedor
+                    .CodigoPostal = fornecedor.CodigoPostal
+                    .CondPag = fornecedor.CondPag
+                    .DataCriacao = fornecedor.DataCriacao
+                    .Localidade = fornecedor.Localidade
+                    .LocalidadeCodigoPostal = fornecedor.LocalidadeCodigoPostal
+                    .LocalOperacao = fornecedor.LocalOperacao
+                    .Fax = fornecedor.Fax
+                    .ModoPag = fornecedor.ModoPag
+                    .Morada = fornecedor.Morada
+                    .Nome = fornecedor.Nome
+                    .NumContribuinte = fornecedor.NumContribuinte
+                    .Pais = fornecedor.Pais
+                    .Telefone = fornecedor.Telefone
+                    .TipoMercado = fornecedor.TipoMercado
                 End With
                 Return obj
             End If

@@ -106,9 +106,9 @@ Public Class GlobalConfig
         Dim fs As System.IO.BinaryReader = New System.IO.BinaryReader( _
             System.IO.File.Open(path, System.IO.FileMode.Open, IO.FileAccess.Read))
         fs.BaseStream.Position = 0
-        Dim Bytelength As Byte() = fs.ReadBytes(Convert.ToInt32(fs.BaseStream.Length))
+        Dim conteudo As Byte() = fs.ReadBytes(Convert.ToInt32(fs.BaseStream.Length))
         fs.Close()
-        Return Bytelength
+        Return conteudo
     End Function
 
 

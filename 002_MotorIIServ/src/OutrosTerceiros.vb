@@ -122,11 +122,11 @@ Public Class OutrosTerceiros
 
         Dim resultado As New MotorIIObj.OutrosTerceiros
         Dim outroTerceiro As BasBEOutroTerceiro
-        Dim dSet As StdBE100.StdBELista
-        dSet = MotorPRI.Consulta("SELECT Terceiro FROM [dbo].[OutrosTerceiros] where NumContrib='" & Replace(numContrib, "'", "''") & "'")
-        If (dSet.Vazia = False) Then
-            dSet.Inicio()
-            outroTerceiro = MotorPRI.Base.OutrosTerceiros.Edita(dSet.Valor(0))
+        Dim lista As StdBE100.StdBELista
+        lista = MotorPRI.Consulta("SELECT Terceiro FROM [dbo].[OutrosTerceiros] where NumContrib='" & Replace(numContrib, "'", "''") & "'")
+        If (lista.Vazia = False) Then
+            lista.Inicio()
+            outroTerceiro = MotorPRI.Base.OutrosTerceiros.Edita(lista.Valor(0))
             If (outroTerceiro Is Nothing) Then
                 Return Nothing
             End If
